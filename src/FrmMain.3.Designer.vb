@@ -1,0 +1,4 @@
+Partial Class FrmMain
+    Inherits Telerik.WinControls.UI.RadRibbonForm
+
+End Class
