@@ -19,8 +19,8 @@ Partial Public Class FrmMain
         ListToFill.Clear()
         Dim MyDescription As New Description
         ' Doubling "]" stops a database name that contains "]" from closing the bracketed
-        ' identifier early.
-        Dim safeDatabase As String = "[" & Replace(database, "]", "]]") & "]"
+        ' identifier early; a name given already bracketed (the linked server's) stays as it is.
+        Dim safeDatabase As String = If(database.StartsWith("["), database, "[" & Replace(database, "]", "]]") & "]")
         SqlcmdForTarifV7.CommandText = "SELECT" _
             & " p.name as code" _
             & ", r.ManufacturerName AS name" _
