@@ -47,7 +47,7 @@ Partial Public Class FrmMain
                     Exit Sub
                 End If
 
-                ResultFromFunction = ReadBrowser(AppDataFolderForWinID & "BrowserFromWeb.txt", WebCatalogList)
+                ResultFromFunction = ReadBrowser(IniElements.TarifV7Folder & "BrowserFromWeb.txt", WebCatalogList)
                 If Not ResultFromFunction = "OK" Then
                     RadMessageBox.Show("ERREUR SUR LE SITE TARIFS." & dblcrlf &
                              "Le site Web de téléchargement des tarifs n'est pas au format Win ID version 5." &

@@ -36,6 +36,7 @@ Module Main
             RadMessageBox.Show("ERREUR PROFIL UILISATEUR.", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Error, ex.Message)
             Exit Sub
         End Try
+        Directory.CreateDirectory(TempFolder)
         If File.Exists(TempFolder & "WinID_Setup.exe") Then File.Delete(TempFolder & "WinID_Setup.exe")
         My.Computer.Network.DownloadFile("http://www.pricing.example/medias/winid_Setup.exe", TempFolder & "WinID_setup.exe")
 
@@ -118,7 +119,7 @@ Module Main
 
         If File.Exists(IniElements.ElecIDV7Folder & "Equiv_ElecIDV7.xlsx") Then
             RadMessageBox.Show("Il existe un fichier d'équivalences dans le répertoire Elec ID. Celui-ci va etre convertis au nouveau format en conservant les équivalences existantes" & dblcrlf & "Vous pouvez éditer le nouveau fichier pour le compléter. Les equivalences se présentent à présent sous forme de code fabricant simple à saisir en colonne D du tableau d'équivalence", "INFORMATION", MessageBoxButtons.OK, RadMessageIcon.Info)
-            Functions.DownloadFile(IniElements.WebAdressForElecID & "Equiv_V2.htm", IniElements.ElecIDV7Folder & "Equiv_V2.htm", True, False)
+            Functions.DownloadFile(IniElements.WebAdressForElecID & "Equiv_V2.htm", IniElements.ElecIDV7Folder & "Equiv_V2.htm", False, False)
             Functions.DecodeFromBase64(IniElements.ElecIDV7Folder & "Equiv_V2.htm", IniElements.ElecIDV7Folder & "Equiv_V2.xlsx")
             File.Delete(IniElements.ElecIDV7Folder & "Equiv_V2.htm")
 
