@@ -507,4 +507,12 @@ Partial Public Class FrmMain
         RadMessageBox.Show("Fontion en cours d'implémentation", "INFORMATION", MessageBoxButtons.OK, RadMessageIcon.Info)
     End Sub
 
+    Private Sub BtnDeleteTarif_Click(sender As Object, e As EventArgs) Handles BtnDeleteTarif.Click
+        Call New FrmDeleteFiles().ShowDialog()
+    End Sub
+
+    Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
+        Call Functions.SerializeIni()
+    End Sub
+
 End Class
