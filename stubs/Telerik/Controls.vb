@@ -26,8 +26,8 @@ Namespace Telerik.WinControls.UI
         ''' <summary>The form's product version, read as .NET Framework does (Mono's own reads a version attribute that compilers do not emit).</summary>
         Public Shadows ReadOnly Property ProductVersion As String
             Get
-                Dim info = CType(Attribute.GetCustomAttribute(GetType().Assembly, GetType(Reflection.AssemblyInformationalVersionAttribute)), Reflection.AssemblyInformationalVersionAttribute)
-                Return If(info Is Nothing, GetType().Assembly.GetName().Version.ToString(), info.InformationalVersion)
+                Dim info = CType(Attribute.GetCustomAttribute(Me.GetType().Assembly, GetType(Reflection.AssemblyInformationalVersionAttribute)), Reflection.AssemblyInformationalVersionAttribute)
+                Return If(info Is Nothing, Me.GetType().Assembly.GetName().Version.ToString(), info.InformationalVersion)
             End Get
         End Property
     End Class
