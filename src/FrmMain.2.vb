@@ -77,7 +77,7 @@ Partial Public Class FrmMain
                    File.Create(IniElements.TarifV7Folder & "BrowserFromLocal.txt").Close()
                 ' The file is created empty just above if it is missing, so this reader always
                 ' finds a file, and ReadLine returns Nothing when it is empty.
-                Dim sr As StreamReader = New StreamReader(IniElements.TarifV7Folder & "BrowserFromlocal.txt")
+                Dim sr As StreamReader = New StreamReader(IniElements.TarifV7Folder & "BrowserFromLocal.txt")
                 Dim line As String = sr.ReadLine
                 Dim values As String() = Split(line, ";")
 
@@ -296,7 +296,7 @@ Partial Public Class FrmMain
                 If Not File.Exists(IniElements.ElecIDV7Folder & "BrowserFromLocal.txt") Then _
                    File.Create(IniElements.ElecIDV7Folder & "BrowserFromLocal.txt").Close()
 
-                Dim sr As StreamReader = New StreamReader(IniElements.ElecIDV7Folder & "BrowserFromlocal.txt")
+                Dim sr As StreamReader = New StreamReader(IniElements.ElecIDV7Folder & "BrowserFromLocal.txt")
                 Dim line As String = sr.ReadLine
                 Dim values As String() = Split(line, ";")
 

@@ -274,11 +274,11 @@ Suivant:    index += 1
                     End If
                 End If
 
-                If System.IO.File.Exists(IniElements.TarifV7Folder & "Base Temps.qdb") Then
-                    File.Delete(IniElements.TarifV7Folder & "Base Temps.qdb")
+                If System.IO.File.Exists(IniElements.TarifV7Folder & "Base temps.qdb") Then
+                    File.Delete(IniElements.TarifV7Folder & "Base temps.qdb")
                 End If
-                If System.IO.File.Exists(IniElements.TarifV7Folder & "Base temps_Old.qdb") Then
-                    My.Computer.FileSystem.RenameFile(IniElements.TarifV7Folder & "Base temps_Old.qdb", "Base Temps.qdb")
+                If System.IO.File.Exists(IniElements.TarifV7Folder & "Base Temps_Old.qdb") Then
+                    My.Computer.FileSystem.RenameFile(IniElements.TarifV7Folder & "Base Temps_Old.qdb", "Base temps.qdb")
                 End If
             End If
 

@@ -37,7 +37,7 @@ Module Main
             Exit Sub
         End Try
         Directory.CreateDirectory(TempFolder)
-        If File.Exists(TempFolder & "WinID_Setup.exe") Then File.Delete(TempFolder & "WinID_Setup.exe")
+        If File.Exists(TempFolder & "WinID_setup.exe") Then File.Delete(TempFolder & "WinID_setup.exe")
         My.Computer.Network.DownloadFile("http://www.pricing.example/medias/winid_Setup.exe", TempFolder & "WinID_setup.exe")
 
         ResultFromFunction = VerifyNewVersion()
