@@ -370,7 +370,7 @@ Public Class FrmManageRebates
         ProgressBar.Value1 = 0
         ProgressBar.Text = "COMPARAISON CLASSEUR EXCEL --> FICHIER REMISES"
         Application.DoEvents()
-        For CurrentRow As Integer = 4 To SortRange.RowCount - 2
+        For CurrentRow As Integer = 4 To SortRange.RowCount
             ' This pass fails when the current key sorts before the imported one. The next pass
             ' fails on the reverse, so together they reject any row whose two keys differ.
             If SortRange.Cells("$A$" & CurrentRow).Value < SortRange.Cells("$B$" & CurrentRow).Value Then
@@ -389,7 +389,7 @@ Public Class FrmManageRebates
         ProgressBar.Value1 = 0
         ProgressBar.Text = "COMPARAISON FICHIER REMISES --> CLASSEUR EXCEL "
         Application.DoEvents()
-        For CurrentRow As Integer = 4 To SortRange.RowCount - 2
+        For CurrentRow As Integer = 4 To SortRange.RowCount
             If SortRange.Cells("$B$" & CurrentRow).Value < SortRange.Cells("$A$" & CurrentRow).Value Then
                 ProgressBar.Value1 = 0
                 ProgressBar.Text = "FIN DE TRAITEMENT"
