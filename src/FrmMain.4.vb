@@ -358,7 +358,7 @@ Partial Public Class FrmMain
                         SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE FieldNames SET ParentName = '{FR}" & txtWFDestinationHeader.Text.Trim.Replace("'", "''") & "' WHERE ParentName = '{FR}" & txtWFOriginalHeader.Text.Trim.Replace("'", "''") & "'")
                         SqliteCmd11 = New SqliteCommand
-                        queryList.Add("UPDATE ColumnsDataMT SET SetOfFields = '" & txtDestinationWFSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalWFSetOfField.Text.Trim.Replace("'", "''") & "'")
+                        queryList.Add("UPDATE ColumnsDataWF SET SetOfFields = '" & txtDestinationWFSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalWFSetOfField.Text.Trim.Replace("'", "''") & "'")
                         ResultFromFunction = Functions.SqliteTransac(queryList, SqliteCnx.ConnectionString)
                         If ResultFromFunction <> "OK" Then
                             MessageBox.Show("ERREUR DE TRANSACTION" & dblcrlf & ResultFromFunction, "ERREUR", MessageBoxButtons.OK, MessageBoxIcon.Error) : Exit Sub
