@@ -133,7 +133,7 @@ Public Class FrmDeleteObsoletes
                 Progress.Text = "SUPPRESSION CONFIGURATEUR " & mancat.Name
                 Application.DoEvents()
                 ' Configurator files are matched by catalogue name, not by code.
-                Dim fichiersAsuppr() As String = System.IO.Directory.GetFiles(IniElements.ElecIDV7Folder, mancat.Name & ".grp")
+                Dim fichiersAsuppr() As String = System.IO.Directory.GetFiles(IniElements.ElecIDV7Folder, mancat.Name & ".GRP")
                 For Each fichier As String In fichiersAsuppr
                     System.IO.File.Delete(fichier)
                 Next
