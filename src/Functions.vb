@@ -337,7 +337,7 @@ Module Functions
     Public Function BuildListOfObsoleteTarif(Folder As String) As String
         ListOfFiles.Clear()
         Try
-            Dim Dated As New Regex("^(.+) \[\d{4}\.\d{2}\.\d{2} - \d{7}\]\.qdb$", RegexOptions.IgnoreCase)
+            Dim Dated As New Regex("^(.+) \[\d{4}\.\d{2}\.\d{2} - \d{7,}\]\.qdb$", RegexOptions.IgnoreCase)
             Dim Files As List(Of FileInfo) = New DirectoryInfo(Folder).GetFiles("*.qdb").Where(Function(f) Dated.IsMatch(f.Name)).OrderBy(Function(f) f.Name, StringComparer.Ordinal).ToList
             For i As Integer = 0 To Files.Count - 2
                 If Dated.Match(Files(i).Name).Groups(1).Value = Dated.Match(Files(i + 1).Name).Groups(1).Value Then ListOfFiles.Add(Files(i))
