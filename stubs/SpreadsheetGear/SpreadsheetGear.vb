@@ -255,9 +255,10 @@ Namespace SpreadsheetGear
                 Return Me
             End Get
         End Property
+        ''' <summary>The zero-based index of the first row.</summary>
         Public ReadOnly Property Row As Integer
             Get
-                Return Row1
+                Return Row1 - 1
             End Get
         End Property
         Public ReadOnly Property RowCount As Integer
