@@ -261,6 +261,8 @@ Partial Public Class FrmMain
                             GoTo EndOfDownload
                         End If
                     End Try
+                    ' The settings and field-set updates below work on the renamed copy.
+                    SqliteCnx.ConnectionString = "Data Source=" & IniElements.TarifV7Folder & NewFileName
                     'MODIFICATION CONNEXION INTERNET GALTENEX V7 (02/02/2023)
                     'Modification connexion internet GALTENEX UNIQUEMENT
                     If IsGaltenex Then

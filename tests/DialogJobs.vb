@@ -73,7 +73,7 @@ Public Class DialogJobs
                                                Using New FileAnswer(export)
                                                    Press(dlg, "btnExportExcel")
                                                End Using
-                                               Edit(export, bad, "E4", "R9")
+                                               Edit(export, bad, "E6", "R9")
                                                Using New FileAnswer(bad)
                                                    Press(dlg, "btnIntegrity")
                                                End Using

@@ -262,6 +262,10 @@ Public Class TariffFileJobs
 
         Dim f = OpenMain()
         Try
+            ' The workforce field set WF is renamed MO on the way (MT/WF correspondence).
+            Member(f, "txtOriginalWFSetOfField").Text = "WF" : Member(f, "txtDestinationWFSetOfField").Text = "MO"
+            Member(f, "txtWFOriginalHeader").Text = "Main d'oeuvre" : Member(f, "txtWFDestinationHeader").Text = "MO"
+            Member(f, "chkApplyWFCorrespondance").Checked = True
             Using d As New Dialogs()
                 ChooseProduct(f, 1)
                 Assert.That(Counter(f), [Is].EqualTo("001"))
@@ -280,6 +284,8 @@ Public Class TariffFileJobs
         Assert.That(Scalar(newest, "SELECT ForcedSellingPricePerUnit FROM Articles WHERE Reference = 'A1'"), [Is].EqualTo(99), "user's price kept")
         Assert.That(Scalar(newest, "SELECT CostPerUnitMT || '/' || CoefficientMT FROM ColumnsDataMT m JOIN Articles a ON a.RowID = m.IDInArticles WHERE a.Reference = 'A1'"), [Is].EqualTo("42.0/1.5"))
         Assert.That(Scalar(newest, "SELECT VariableValue FROM SettingsTable WHERE VariableName = '#REBATESVERSION#'"), [Is].EqualTo(123))
+        Assert.That(Scalar(newest, "SELECT group_concat(DISTINCT SetOfFields) FROM ColumnsDataWF"), [Is].EqualTo("MO"))
+        Assert.That(Scalar(newest, "SELECT ColumnId || ' ' || SetOfFieldName FROM FieldNames WHERE HardColumnName = 'TimePerUnit'"), [Is].EqualTo("MO_Time {FR}MO"))
         Dim reb = folder & "Rebates.qdbr"
         Assert.That(Scalar(reb, "SELECT group_concat(RebateCode || '=' || Rebate) FROM (SELECT * FROM Rebates WHERE ManufacturerCode = 'ACME' ORDER BY RebateCode)"), [Is].EqualTo("R1=33.0,R2=20.0"))
         Assert.That(Scalar(reb, "SELECT count(*) FROM Rebates WHERE ManufacturerCode = 'ZED'"), [Is].EqualTo(1))
