@@ -375,8 +375,7 @@ Module Functions
         Try
             Using Cnx As New SqlConnection(cnxTarifV7.ConnectionString)
                 Cnx.Open()
-                Dim Trans As SqlTransaction = Cnx.BeginTransaction
-                Try
+                Using Trans As SqlTransaction = Cnx.BeginTransaction
                     Dim Cmd As New SqlCommand("", Cnx, Trans)
                     Cmd.CommandTimeout = IniElements.SqlTimeOut
                     Cmd.Parameters.AddWithValue("@code", Code)
@@ -392,10 +391,7 @@ Module Functions
                         Cmd.ExecuteNonQuery()
                     Next
                     Trans.Commit()
-                Catch
-                    Trans.Rollback()
-                    Throw
-                End Try
+                End Using
             End Using
             Return "OK"
         Catch ex As Exception
@@ -459,8 +455,7 @@ Module Functions
             Using Src As New SQLiteConnection("Data Source=" & SourceFile & ";FailIfMissing=True"), Dst As New SqlConnection(cnxElecIDV7.ConnectionString)
                 Src.Open()
                 Dst.Open()
-                Dim Trans As SqlTransaction = Dst.BeginTransaction
-                Try
+                Using Trans As SqlTransaction = Dst.BeginTransaction
                     Dim Cmd As New SqlCommand(DeleteSql, Dst, Trans)
                     Cmd.CommandTimeout = IniElements.SqlTimeOut
                     For Each Value As KeyValuePair(Of String, Object) In Fixed
@@ -485,10 +480,7 @@ Module Functions
                         End While
                     End Using
                     Trans.Commit()
-                Catch
-                    Trans.Rollback()
-                    Throw
-                End Try
+                End Using
             End Using
             Return "OK"
         Catch ex As Exception

@@ -3,8 +3,8 @@
 Imports System.Data.SQLite
 
 Public Module Catalogues
-    Private Const TariffAddress As String = "http://tarif.pricing.example/tarifidV7/"
-    Private Const ConfiguratorAddress As String = "http://tarif.pricing.example/ElecIDV7/"
+    ''' <summary>The site's addresses of the tariff catalogues and of the configurators.</summary>
+    Public Const Web As String = "http://tarif.pricing.example/tarifidV7/", Elec As String = "http://tarif.pricing.example/ElecIDV7/"
     ''' <summary>Size of the pieces (bytes) the web stand-in cuts the published zips into.</summary>
     Private Const ChunkSize As Integer = 1500
 
@@ -124,9 +124,9 @@ Public Module Catalogues
         Exec(path, sql.ToArray())
     End Sub
 
-    ''' <summary>WebSite.exe publish Site TariffAddress ConfiguratorAddress ChunkSize args... (e.g. "tarif", "Code|Name|yyyyMMdd|Version|file.qdb").</summary>
+    ''' <summary>WebSite.exe publish Site Web Elec ChunkSize args... (e.g. "tarif", "Code|Name|yyyyMMdd|Version|file.qdb").</summary>
     Public Sub Publish(ParamArray args As String())
-        Dim all As New List(Of Object) From {"publish", Harness.Site, TariffAddress, ConfiguratorAddress, ChunkSize}
+        Dim all As New List(Of Object) From {"publish", Harness.Site, Web, Elec, ChunkSize}
         all.AddRange(args)
         Harness.RunTool("WebSite.exe", all.ToArray())
     End Sub

@@ -3,15 +3,13 @@ Imports ClosedXML.Excel
 
 <TestFixture>
 Public Class ConfiguratorJobs
-    Private Const Elec As String = "http://tarif.pricing.example/ElecIDV7/"
     Private Data, Cfg, Tar As String
 
     <SetUp>
     Public Sub Folders()
         ' Each test sees only the configurators it publishes.
-        Dim site = Path.Combine(Harness.Site, "tarif.pricing.example", "ElecIDV7")
-        If Directory.Exists(site) Then Directory.Delete(site, True)
-        Data = MakeFolder("cfgdata") : Cfg = MakeFolder("elecid") : Tar = MakeFolder("tarifs")
+        ClearTariffSite("ElecIDV7")
+        Data = NewFolder("cfgdata") : Cfg = NewFolder("elecid") : Tar = NewFolder("tarifs")
         Ini().ElecIDV7Folder = Cfg : Ini().TarifV7Folder = Tar
         Ini().WebAdressForElecID = Elec : Ini().WebUserForTarif = Nothing
         Ini().TransferElecIDV7 = False
@@ -20,17 +18,9 @@ Public Class ConfiguratorJobs
 
     <TearDown>
     Public Sub CloseForms()
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList() : f.Dispose() : Next
+        DisposeForms()
         Ini().TransferElecIDV7 = False
     End Sub
-
-    Private Shared Function Tags() As Dictionary(Of String, String)
-        Dim res As New Dictionary(Of String, String)
-        For Each c As WinID_V5.Description In Member("GeneralDeclarations", "ResCatalogList")
-            res(c.Code) = CStr(c.CatIcone.Tag)
-        Next
-        Return res
-    End Function
 
     ''' <summary>An equivalence workbook: from row 5, column C a manufacturer code, column D (left editable) the code to use.</summary>
     Friend Shared Sub CreateEquiv(path As String, ParamArray rows As String())
@@ -61,9 +51,9 @@ Public Class ConfiguratorJobs
         CreateGrp(Data & "w1.GRP", "ABB|R1") : CreateGrp(Data & "w2.GRP", "LEG|R2")
         Publish("grp", "CFG1|Tableau|20240101|3|" & Data & "w1.GRP", "grp", "CFG2|Eclairage|20240101|1|" & Data & "w2.GRP")
         File.WriteAllText(Cfg & "BrowserFromLocal.txt", "CFG2;Eclairage;20230101;1;100;1;100;100;GRP" & vbCrLf & "CFGOLD;Vieux;20200101;1;100;1;100;100;GRP" & vbCrLf)
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs("OK")
-            Choose(f, 3)
+            ChooseProduct(f, 3)
             Assert.That(d.Seen, [Is].Empty)
             Dim t = Tags()
             Assert.That(t("CFG1"), [Is].EqualTo("NEW"))
@@ -73,7 +63,7 @@ Public Class ConfiguratorJobs
             Assert.That(Member(f, "GridView").Columns("Name").HeaderText, [Is].EqualTo("Configurateur"))
 
             Ini().TarifV7Folder = Tar & "absent/"
-            Choose(f, 3)
+            ChooseProduct(f, 3)
             Assert.That(d.Last(), [Does].StartWith("REPERTOIRE INEXISTANT").And.Contains("Base temps"))
         End Using
     End Sub
@@ -95,14 +85,14 @@ Public Class ConfiguratorJobs
         UseElecDb("Elec11")
         Ini().TransferElecIDV7 = True
         ' Pieces of 200 bytes, so that the configurator comes in several.
-        Harness.RunTool("WebSite.exe", "publish", Harness.Site, "http://tarif.pricing.example/tarifidV7/", Elec, 200,
+        Harness.RunTool("WebSite.exe", "publish", Harness.Site, Web, Elec, 200,
                         "grp", "CFGA|Tableau A|20240101|2|" & Data & "a.GRP", "basetemps", Data & "Base temps.qdb")
 
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs("Non")
-            Choose(f, 3)
+            ChooseProduct(f, 3)
             Assert.That(CType(Member("GeneralDeclarations", "WebCatalogList"), List(Of WinID_V5.Description)).Single().NumberOfChunks, [Is].GreaterThan(1))
-            Press(f, "btnDownload")
+            Click(f, "btnDownload")
             Assert.That(d.Seen, [Is].Empty)
         End Using
         Dim grp = Cfg & "Tableau A.GRP"
@@ -130,12 +120,10 @@ Public Class ConfiguratorJobs
         Publish("grp", "CFGX|Tableau X|20240101|1|" & Data & "x.GRP")
         CreateGrp(Cfg & "Tableau X.GRP", "ABB|R1") : CreateGrp(Cfg & "Vieux.GRP", "ABB|R9")
         File.WriteAllText(Cfg & "BrowserFromLocal.txt", "CFGOLD;Vieux;20200101;1;100;1;100;100;GRP" & vbCrLf & "CFGX;Tableau X;20240101;1;100;1;100;100;GRP" & vbCrLf)
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs("Oui")
-            Choose(f, 3)
-            Dim inside As New InDialog(d, Sub(dlg) Press(dlg, "btnDelete"))
-            Press(f, "btnObsolete")
-            inside.Check()
+            ChooseProduct(f, 3)
+            InDialog(d, f, "btnObsolete", Sub(dlg) Click(dlg, "btnDelete"))
         End Using
         Assert.That(File.Exists(Cfg & "Tableau X.GRP"))
         Assert.That(File.Exists(Cfg & "Vieux.GRP"), [Is].False, "le .GRP du configurateur obsolète")
@@ -143,28 +131,16 @@ Public Class ConfiguratorJobs
         Assert.That(list, [Does].Contain("CFGX;Tableau X").And.Not.Contain("CFGOLD"))
     End Sub
 
-    ''' <summary>Runs Sub main with these settings written into WinIDini.xml; the usual settings file is put back afterwards.</summary>
-    Private Shared Function StartProgram(d As Dialogs) As String
-        Dim profile As String = Member("GeneralDeclarations", "AppDataFolderForWinID")
-        Dim iniFile = profile & "WinIDini.xml"
+    ''' <summary>Sub main started with these settings written into WinIDini.xml; the usual settings file is put back afterwards.</summary>
+    Private Shared Function StartWithSettings() As String
+        Dim iniFile = Member("GeneralDeclarations", "AppDataFolderForWinID") & "WinIDini.xml"
         Dim saved = If(File.Exists(iniFile), File.ReadAllBytes(iniFile), Nothing)
-        Dim title As String = Nothing
         Try
-            Directory.CreateDirectory(profile)
             Assert.That(Invoke("Functions", "SerializeIni"), [Is].EqualTo("OK"))
-            Publish("setup", Path.Combine(Harness.BinDir, "WebSite.exe"))
-            Using t As New Timer With {.Interval = 100}
-                AddHandler t.Tick, Sub()
-                                       Dim f = Application.OpenForms.OfType(Of WinID_V5.FrmMain)().FirstOrDefault(Function(x) x.Text.StartsWith("Win ID V"))
-                                       If f IsNot Nothing Then title = f.Text : f.Close()
-                                   End Sub
-                t.Start()
-                Invoke("Main", "main")
-            End Using
+            Return Prog.StartProgram()
         Finally
             If saved Is Nothing Then File.Delete(iniFile) Else File.WriteAllBytes(iniFile, saved)
         End Try
-        Return title
     End Function
 
     ''' <summary>The old equivalence file becomes Equiv_V2.xlsx: the site's layout, column D where the old choice differed.</summary>
@@ -174,7 +150,7 @@ Public Class ConfiguratorJobs
         Publish("equiv", Data & "Equiv_V2.xlsx")
         CreateEquiv(Cfg & "Equiv_ElecIDV7.xlsx", "ABB [Abb]|ABB|ABX [Abx France]", "LEG [Legrand]|LEG|LEG [Legrand]", "SCH [Schneider]|SCH|SCX [Scx]")
         Using d As New Dialogs("OK")
-            Assert.That(StartProgram(d), [Does].StartWith("Win ID V5"))
+            Assert.That(StartWithSettings(), [Does].StartWith("Win ID V5"))
             Assert.That(d.Seen.Single(), [Does].StartWith("Il existe un fichier d'équivalences"))
         End Using
         Assert.That(File.Exists(Cfg & "Equiv_ElecIDV7.xlsx"), [Is].False)
@@ -192,7 +168,7 @@ Public Class ConfiguratorJobs
         UseElecDb("Elec20")
         Ini().TransferElecIDV7 = True
         Using d As New Dialogs("OK")
-            StartProgram(d)
+            StartWithSettings()
             Assert.That(d.Seen, [Is].Empty)
         End Using
         Dim sql = Db("Elec20")

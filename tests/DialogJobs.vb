@@ -3,20 +3,18 @@ Imports ClosedXML.Excel
 
 <TestFixture>
 Public Class DialogJobs
-    Private Const Tariffs As String = "http://tarif.pricing.example/tarifidV7/"
-    Private Const Elec As String = "http://tarif.pricing.example/ElecIDV7/"
     Private Data, Tar, Cfg As String
 
     <SetUp>
     Public Sub Folders()
-        Data = MakeFolder("dlgdata") : Tar = MakeFolder("tarifs") : Cfg = MakeFolder("elecid")
+        Data = NewFolder("dlgdata") : Tar = NewFolder("tarifs") : Cfg = NewFolder("elecid")
         Ini().TarifV7Folder = Tar : Ini().ElecIDV7Folder = Cfg
-        Ini().WebAdressForTarif = Tariffs : Ini().WebAdressForElecID = Elec : Ini().WebUserForTarif = Nothing
+        Ini().WebAdressForTarif = Web : Ini().WebAdressForElecID = Elec : Ini().WebUserForTarif = Nothing
     End Sub
 
     <TearDown>
     Public Sub CloseForms()
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList() : f.Dispose() : Next
+        DisposeForms()
     End Sub
 
     ''' <summary>
@@ -24,20 +22,17 @@ Public Class DialogJobs
     ''' Chooses the file product, deletes the obsolete ones from their dialog.
     ''' </summary>
     Private Sub DeleteObsolete(keep As String)
-        Dim site = Path.Combine(Harness.Site, "tarif.pricing.example", "tarifidV7")
-        If Directory.Exists(site) Then Directory.Delete(site, True)
+        ClearTariffSite()
         CreateCatalogue(Data & "keep.qdb", keep, "Garde", 45000, 1, "K1")
         Publish("tarif", keep & "|Garde|20240101|1|" & Data & "keep.qdb")
         For Each name In {"OLD [2022.01.01 - 0000001].qdb", "OLD [2023.01.01 - 0000001].qdb", keep & " [2024.01.01 - 0000001].qdb"}
             File.Copy(Data & "keep.qdb", Tar & name)
         Next
         File.WriteAllText(Tar & "BrowserFromLocal.txt", "OLD;Ancien;20230101;1;100;1;100;100" & vbCrLf & keep & ";Garde;20240101;1;100;1;100;100" & vbCrLf)
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs("OK", "Oui")
-            Choose(f, 1)
-            Dim inside As New InDialog(d, Sub(dlg) Press(dlg, "btnDelete"))
-            Press(f, "btnObsolete")
-            inside.Check()
+            ChooseProduct(f, 1)
+            InDialog(d, f, "btnObsolete", Sub(dlg) Click(dlg, "btnDelete"))
             Assert.That(d.Seen.Last(), [Does].StartWith("Etes vous sur de vouloir supprimer"))
         End Using
     End Sub
@@ -59,32 +54,30 @@ Public Class DialogJobs
         CreateRebatesFile(Tar & "Rebates.qdbr", "ABC|Abc|R1|Remise 1|10", "ABC|Abc|R2|Remise 2|20", "DEF|Def|R1|Remise D|5")
         Dim export = Data & "export.xlsx", bad = Data & "bad.xlsx", good = Data & "good.xlsx"
         Dim sheet As New List(Of String)
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs("OK", "OK", "OK")
-            Dim inside As New InDialog(d, Sub(dlg)
-                                               Press(dlg, "btnLoadRebates")
-                                               Dim ws = Member(dlg, "Ws")
-                                               For r = 4 To 7
-                                                   sheet.Add(String.Join("|", {"B", "C", "E", "F", "G"}.Select(Function(c) Convert.ToString(ws.Cells(c & r).Value))))
-                                               Next
-                                               Dim grid As DataGridView = Member(dlg, "wbView").Grid
-                                               grid.Rows(3).Cells(6).Value = "15"
-                                               Press(dlg, "btnSave")
-                                               Using New FileAnswer(export)
-                                                   Press(dlg, "btnExportExcel")
-                                               End Using
-                                               Edit(export, bad, "E6", "R9")
-                                               Using New FileAnswer(bad)
-                                                   Press(dlg, "btnIntegrity")
-                                               End Using
-                                               Edit(export, good, "G5", 25)
-                                               Using New FileAnswer(good)
-                                                   Press(dlg, "btnImportExcel")
-                                               End Using
-                                               Press(dlg, "btnQuit")
-                                           End Sub)
-            Press(f, "btnManageRebates")
-            inside.Check()
+            InDialog(d, f, "btnManageRebates", Sub(dlg)
+                Click(dlg, "btnLoadRebates")
+                Dim ws = Member(dlg, "Ws")
+                For r = 4 To 7
+                    sheet.Add(String.Join("|", {"B", "C", "E", "F", "G"}.Select(Function(c) Convert.ToString(ws.Cells(c & r).Value))))
+                Next
+                Dim grid As DataGridView = Member(dlg, "wbView").Grid
+                grid.Rows(3).Cells(6).Value = "15"
+                Click(dlg, "btnSave")
+                Using New FileAnswer(export)
+                    Click(dlg, "btnExportExcel")
+                End Using
+                Edit(export, bad, "E6", "R9")
+                Using New FileAnswer(bad)
+                    Click(dlg, "btnIntegrity")
+                End Using
+                Edit(export, good, "G5", 25)
+                Using New FileAnswer(good)
+                    Click(dlg, "btnImportExcel")
+                End Using
+                Click(dlg, "btnQuit")
+            End Sub)
             Assert.That(d.Seen.Count, [Is].EqualTo(3), String.Join(vbLf, d.Seen))
             Assert.That(d.Seen(0), [Does].StartWith("SAUVEGARDE OK"))
             Assert.That(d.Seen(1), [Does].Contain("le test d'intégrité a détecté des erreurs"))
@@ -112,19 +105,17 @@ Public Class DialogJobs
         CreateCatalogue(a, "AAA", "Aaa", 45000, 1, "A1")
         CreateCatalogue(b, "BBB", "Bbb", 45000, 1, "B1")
         Dim counts As New List(Of Object)
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs("Non", "OK", "Oui", "OK")
-            Dim inside As New InDialog(d, Sub(dlg)
-                                               CallByName(Member(dlg, "rbnTarifV7Folder"), "IsChecked", CallType.Let, True)
-                                               Using New FileAnswer(a)
-                                                   Press(dlg, "btnUpdate")
-                                               End Using
-                                               counts.Add(Scalar(a, "SELECT count(*) FROM FieldNames")) : counts.Add(Scalar(b, "SELECT count(*) FROM FieldNames"))
-                                               Press(dlg, "btnUpdate")
-                                               counts.Add(Scalar(b, "SELECT count(*) FROM FieldNames"))
-                                           End Sub)
-            Press(f, "btnDefaultLayout")
-            inside.Check()
+            InDialog(d, f, "btnDefaultLayout", Sub(dlg)
+                CallByName(Member(dlg, "rbnTarifV7Folder"), "IsChecked", CallType.Let, True)
+                Using New FileAnswer(a)
+                    Click(dlg, "btnUpdate")
+                End Using
+                counts.Add(Scalar(a, "SELECT count(*) FROM FieldNames")) : counts.Add(Scalar(b, "SELECT count(*) FROM FieldNames"))
+                Click(dlg, "btnUpdate")
+                counts.Add(Scalar(b, "SELECT count(*) FROM FieldNames"))
+            End Sub)
             Assert.That(d.Seen.Where(Function(s) s.StartsWith("LA PRESENTATION STANDARD A ETE RETABLIE")).Count, [Is].EqualTo(2), String.Join(vbLf, d.Seen))
         End Using
         Assert.That(counts, [Is].EqualTo({35, 3, 35}), "un fichier choisi, puis tout le répertoire")
@@ -140,15 +131,13 @@ Public Class DialogJobs
         ConfiguratorJobs.CreateEquiv(Data & "Equiv_V2.xlsx", "Schneider|SCH|", "Abb|ABB|", "Legrand|LEG|")
         Publish("equiv", Data & "Equiv_V2.xlsx")
         ConfiguratorJobs.CreateEquiv(Cfg & "Equiv_V2.xlsx", "Abb|ABB|ABX", "Vieux|OLD|")
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs()
-            Dim inside As New InDialog(d, Sub(dlg)
-                                               Dim grid As DataGridView = Member(dlg, "wbEquiv").Grid
-                                               grid.Rows(5).Cells(3).Value = "LGX"
-                                               Press(dlg, "btnSave")
-                                           End Sub)
-            Press(f, "btnEditEquiv")
-            inside.Check()
+            InDialog(d, f, "btnEditEquiv", Sub(dlg)
+                Dim grid As DataGridView = Member(dlg, "wbEquiv").Grid
+                grid.Rows(5).Cells(3).Value = "LGX"
+                Click(dlg, "btnSave")
+            End Sub)
             Assert.That(d.Seen, [Is].Empty)
         End Using
         Assert.That(ConfiguratorJobs.Cells(Cfg & "Equiv_V2.xlsx", "C"), [Is].EqualTo({"ABB", "LEG", "SCH"}))
@@ -157,7 +146,7 @@ Public Class DialogJobs
 
         Ini().WebAdressForElecID = Elec & "absent/"
         Using boxes As New PlainBoxes()
-            Press(f, "btnEditEquiv")
+            Click(f, "btnEditEquiv")
             Assert.That(boxes.Seen.Single(), [Does].Contain("Impossible de télécharger le fichier d'équivalences"))
         End Using
         Assert.That(ConfiguratorJobs.Cells(Cfg & "Equiv_V2.xlsx", "D"), [Is].EqualTo({"ABX", "LGX", ""}))
@@ -166,13 +155,13 @@ Public Class DialogJobs
     <Test>
     Public Sub Job18_DeleteEquivalences()
         ConfiguratorJobs.CreateEquiv(Cfg & "Equiv_V2.xlsx", "Abb|ABB|ABX")
-        Dim f = ShowMain()
+        Dim f = OpenMain()
         Using d As New Dialogs("Non", "Oui")
-            Press(f, "btnDeleteEquiv")
+            Click(f, "btnDeleteEquiv")
             Assert.That(File.Exists(Cfg & "Equiv_V2.xlsx"), "Non : gardée")
-            Press(f, "btnDeleteEquiv")
+            Click(f, "btnDeleteEquiv")
             Assert.That(File.Exists(Cfg & "Equiv_V2.xlsx"), [Is].False, "Oui : supprimée")
-            Press(f, "btnDeleteEquiv")
+            Click(f, "btnDeleteEquiv")
             Assert.That(d.Seen.Count, [Is].EqualTo(2), "rien n'est demandé sans table")
             Assert.That(d.Seen(0), [Does].StartWith("Etes vous sur de vouloir supprimer la table d'équivalence"))
         End Using

@@ -1,10 +1,12 @@
 ' Test helpers: start the two stand-ins of stubs/ on free loopback ports, give the program a fresh profile folder,
-' reach the program's Friend members by reflection, and answer its modal boxes as a user would.
+' reach the program's Friend members by reflection, drive it and answer its modal boxes as a user would.
 Imports System.Diagnostics
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Threading
+Imports Telerik.WinControls.UI
+Imports Timer = System.Windows.Forms.Timer
 
 <Assembly: Apartment(ApartmentState.STA)>
 <Assembly: NonParallelizable>
@@ -81,7 +83,7 @@ Public Class Harness
     End Sub
 End Class
 
-''' <summary>Reaches the program's Friend members (modules, forms' controls) by reflection.</summary>
+''' <summary>Reaches the program's Friend members (modules, forms' controls) by reflection; the steps the tests share.</summary>
 Public Module Prog
     Public ReadOnly App As Assembly = GetType(WinID_V5.Description).Assembly
     Private Const Any As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase
@@ -151,6 +153,141 @@ Public Module Prog
             Thread.Sleep(10)
         Loop While sw.ElapsedMilliseconds < ms
     End Sub
+
+    ''' <summary>A new empty folder under Harness.Root, its path ending with "/".</summary>
+    Public Function NewFolder(name As String) As String
+        Dim p = Path.Combine(Harness.Root, name & "-" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Directory.CreateDirectory(p)
+        Return p & "/"
+    End Function
+
+    Public Function Server() As String
+        Return "127.0.0.1," & Harness.SqlPort
+    End Function
+
+    Public Function Db(name As String) As String
+        Return Path.Combine(Harness.SqlData, name & ".db")
+    End Function
+
+    ''' <summary>Copies a SQLite file into the SQL stand-in as database name.</summary>
+    Public Sub AddDb(name As String, file As String, Optional collation As String = "French_CI_AS")
+        Harness.RunTool("SqlServer.exe", "add", Harness.SqlData, name, file, collation)
+    End Sub
+
+    Public Sub DropDb(name As String)
+        File.Delete(Db(name)) : File.Delete(Path.ChangeExtension(Db(name), ".collation"))
+    End Sub
+
+    ''' <summary>Settings of the tariff database (SQL authentication) as the File page stores them.</summary>
+    Public Sub UseTarifDb(name As String)
+        Dim i = Ini()
+        i.TarifV7_DB_Server = Server() : i.TarifV7_DB_Name = name : i.TarifV7_DB_AuthMode = "SQL"
+        i.TarifV7_DB_User = Harness.SqlUser : i.TarifV7_DB_Pass = Harness.SqlPass
+    End Sub
+
+    Public Sub UseElecDb(name As String)
+        Dim i = Ini()
+        i.ElecIDV7_DB_Server = Server() : i.ElecIDV7_DB_Name = name : i.ElecIDV7_DB_AuthMode = "SQL"
+        i.ElecIDV7_DB_User = Harness.SqlUser : i.ElecIDV7_DB_Pass = Harness.SqlPass
+    End Sub
+
+    ''' <summary>A configurator database: the three tables the program writes.</summary>
+    Public Sub CreateElecDb(path As String)
+        Exec(path, "CREATE TABLE SettingsTable (VariableName TEXT UNIQUE, VariableValue REAL, VariableText TEXT, VariableBlob BLOB)",
+             "CREATE TABLE GroupArticles (ConfiguratorCode TEXT, ConfiguratorName TEXT, Manufacturer TEXT, Reference TEXT, Description TEXT, Quantity REAL)",
+             "CREATE TABLE BaseTemps (Reference TEXT, Description TEXT, Family TEXT, Unit TEXT, SetOfFields TEXT, TimePerUnit REAL, TimeKindID INTEGER, " &
+             "CoefficientWF REAL, ForcedSellingCoefficientWF REAL, ForcedSellingPricePerUnitWF REAL, CurrencyOfForcedPriceWF TEXT, TakeForcedSellingPriceWF INTEGER)")
+    End Sub
+
+    ''' <summary>The compared list of catalogues (or configurators) the grid shows.</summary>
+    Public Function ResList() As List(Of WinID_V5.Description)
+        Return Member("GeneralDeclarations", "ResCatalogList")
+    End Function
+
+    ''' <summary>The state (NEW, TOUPD, NOTHING, DEL) of each entry of that list, by code.</summary>
+    Public Function Tags() As Dictionary(Of String, String)
+        Dim res As New Dictionary(Of String, String)
+        For Each c In ResList()
+            res(c.Code) = CStr(c.CatIcone.Tag)
+        Next
+        Return res
+    End Function
+
+    ''' <summary>Disposes every open form (what a test left open).</summary>
+    Public Sub DisposeForms()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList() : f.Dispose() : Next
+    End Sub
+
+    ''' <summary>Publishes the setup and runs Sub main; closes FrmMain once its title is set and returns that title.</summary>
+    Public Function StartProgram() As String
+        Publish("setup", Path.Combine(Harness.BinDir, "WebSite.exe"))
+        Dim title As String = Nothing
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   Dim f = Application.OpenForms.OfType(Of WinID_V5.FrmMain)().FirstOrDefault(Function(x) x.Text.StartsWith("Win ID V"))
+                                   If f IsNot Nothing Then title = f.Text : f.Close()
+                               End Sub
+            t.Start()
+            Invoke("Main", "main")
+        End Using
+        Return title
+    End Function
+
+    ''' <summary>FrmMain shown, its load timer run (title set, product list filled).</summary>
+    Public Function OpenMain() As WinID_V5.FrmMain
+        Dim f As New WinID_V5.FrmMain
+        f.Show()
+        Assert.That(WaitFor(Function() f.Text.StartsWith("Win ID V"), 15000), "FrmMain sans titre")
+        Return f
+    End Function
+
+    ''' <summary>Chooses an entry of the product list as the user does, through the placeholder so that it is always a change.</summary>
+    Public Sub ChooseProduct(f As WinID_V5.FrmMain, index As Integer)
+        Dim lst As ComboBox = Member(f, "lstProducts")
+        lst.SelectedIndex = 0
+        lst.SelectedIndex = index
+        Pump(100)
+    End Sub
+
+    ''' <summary>Clicks a button as a user: its ribbon tab is selected, or its backstage page shown, first.</summary>
+    Public Sub Click(owner As Object, name As String)
+        Dim b As Button = Member(owner, name)
+        Dim p = b.Parent
+        Do While p IsNot Nothing
+            If TypeOf p Is RibbonTab Then CType(p, RibbonTab).IsSelected = True
+            Dim view = TryCast(p.Parent, RadRibbonBarBackstageView)
+            If view IsNot Nothing AndAlso TypeOf p Is BackstageViewPage Then
+                If Not view.Visible Then view.ShowView()
+                view.SelectedItem = view.Items.OfType(Of BackstageTabItem)().First(Function(t) t.Page Is p)
+            End If
+            p = p.Parent
+        Loop
+        Pump(50)
+        Assert.That(b.Visible AndAlso b.Enabled, name & " n'est pas cliquable")
+        b.PerformClick()
+        Pump(100)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks opener on owner and acts inside the modal dialog it opens: act runs from the dialog's message loop (not inside
+    ''' a timer tick of d, so the boxes it opens are answered); the dialog is closed afterwards, and what act threw thrown here.
+    ''' </summary>
+    Public Sub InDialog(d As Dialogs, owner As Object, opener As String, act As Action(Of Form))
+        Dim failure As Exception = Nothing
+        d.OnForm = Sub(f) f.BeginInvoke(New Action(
+            Sub()
+                Try
+                    Pump(400)
+                    act(f)
+                Catch ex As Exception
+                    failure = ex
+                Finally
+                    If Not f.IsDisposed AndAlso f.Visible Then f.Close()
+                End Try
+            End Sub))
+        Click(owner, opener)
+        If failure IsNot Nothing Then Throw New Exception("Dans la boîte de dialogue : " & failure.ToString())
+    End Sub
 End Module
 
 ''' <summary>
@@ -160,7 +297,7 @@ End Module
 Public Class Dialogs
     Implements IDisposable
     Private ReadOnly Answers As New Queue(Of String)
-    Private ReadOnly Tick As New Windows.Forms.Timer With {.Interval = 50}
+    Private ReadOnly Tick As New Timer With {.Interval = 50}
     ''' <summary>Text (message, then details) of every box answered, in order.</summary>
     Public ReadOnly Seen As New List(Of String)
     ''' <summary>Runs on the UI thread when a non-box form (a dialog of the program) is open and no box is waiting.</summary>
@@ -212,5 +349,73 @@ Public Class Dialogs
     Public Sub Dispose() Implements IDisposable.Dispose
         Tick.Stop()
         Tick.Dispose()
+    End Sub
+End Class
+
+''' <summary>Answers the plain Windows Forms message boxes (MsgBox) with their first button and records their text.</summary>
+Class PlainBoxes
+    Implements IDisposable
+    Public ReadOnly Seen As New List(Of String)
+    Private ReadOnly Tick As New Timer With {.Interval = 50}
+    Public Sub New()
+        AddHandler Tick.Tick, AddressOf Look
+        Tick.Start()
+    End Sub
+    Private Sub Look(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible Then Continue For
+            Seen.Add(String.Join(" ", f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).
+                Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))))
+            Dim btn = f.Controls.OfType(Of Button)().FirstOrDefault()
+            If btn IsNot Nothing Then btn.PerformClick() Else f.Close()
+            Return
+        Next
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Tick.Stop() : Tick.Dispose()
+    End Sub
+End Class
+
+''' <summary>Answers the next file dialogs (open or save) with file names, as a user typing one and clicking Open/Save.</summary>
+Class FileAnswer
+    Implements IDisposable
+    Private ReadOnly Names As New Queue(Of String)
+    Private ReadOnly Tick As New Timer With {.Interval = 100}
+    Private Acted As Form
+    Public Sub New(ParamArray files As String())
+        For Each f In files : Names.Enqueue(f) : Next
+        ' The dialog opens on the desktop folder: one under the test root, named in the profile's user-dirs.dirs.
+        Dim desktop = Path.Combine(Harness.Root, "Desktop")
+        Directory.CreateDirectory(desktop)
+        Dim config = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Directory.CreateDirectory(config)
+        File.WriteAllText(Path.Combine(config, "user-dirs.dirs"), "XDG_DESKTOP_DIR=""" & desktop & """" & vbLf)
+        AddHandler Tick.Tick, AddressOf Look
+        Tick.Start()
+    End Sub
+    Private Shared Function All(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(All(x)))
+    End Function
+    ' Clicks from the message loop, not inside this tick, so that what the click opens can be answered too.
+    Private Shared Sub Later(b As Button)
+        b.BeginInvoke(New Action(AddressOf b.PerformClick))
+    End Sub
+    Private Sub Look(sender As Object, e As EventArgs)
+        Dim open = Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible).ToList()
+        ' The dialog's own notices (a missing default folder) are acknowledged.
+        Dim notice = open.FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
+        If notice IsNot Nothing AndAlso Acted IsNot Nothing Then Later(notice.Controls.OfType(Of Button)().First()) : Return
+        Dim dlg = open.FirstOrDefault(Function(x) x.GetType().Name = "DialogForm")
+        If dlg Is Nothing Then
+            If Acted IsNot Nothing Then Names.Dequeue() : Acted = Nothing
+            Return
+        End If
+        If Names.Count = 0 Then Return
+        Acted = dlg
+        All(dlg).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Names.Peek()
+        Later(All(dlg).OfType(Of Button)().First(Function(b) {"Open", "Save", "Ouvrir", "Enregistrer"}.Contains(b.Text.Replace("&", ""))))
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Tick.Stop() : Tick.Dispose()
     End Sub
 End Class

@@ -206,31 +206,27 @@ Public Class Rules
         File.WriteAllLines(folder & "BrowserFromLocal.txt", {"AAA;Alpha;20240315;x"})
         UseTariffFolder(folder & "absent/")
         Dim f = OpenMain()
-        Dim choose = Sub()
-                         ChooseProduct(f, 0)
-                         ChooseProduct(f, 1)
-                     End Sub
         Try
             Using d As New Dialogs()
-                choose()
+                ChooseProduct(f, 1)
                 Assert.That(d.Last(), [Does].StartWith("REPERTOIRE INEXISTANT OU INACCESSIBLE."))
                 UseTariffFolder(folder)
                 Ini().WebAdressForTarif = "http://tarif.pricing.example/absent/"
-                choose()
+                ChooseProduct(f, 1)
                 Assert.That(d.Last(), [Does].StartWith("CHARGEMENT DE LA LISTE DES FABRICANTS IMPOSSIBLE."))
                 Ini().WebAdressForTarif = "http://tarif.pricing.example/bad/"
-                choose()
+                ChooseProduct(f, 1)
                 Assert.That(d.Last(), [Does].StartWith("ERREUR SUR LE SITE TARIFS."))
                 Assert.That(d.Last(), [Does].Contain("3 champs"))
                 ' A V4 local list: refused, nothing shown and the file kept; accepted, converted.
                 Ini().WebAdressForTarif = Web
                 d.Expect("Non")
-                choose()
+                ChooseProduct(f, 1)
                 Assert.That(d.Last(), [Does].StartWith("LISTE DE FABRICANTS INCOMPATIBLE AVEC WINID V5."))
                 Assert.That(Grid(f).Rows.Count, [Is].EqualTo(0))
                 Assert.That(File.ReadAllText(folder & "BrowserFromLocal.txt"), [Does].StartWith("AAA;Alpha;20240315;x"))
                 d.Expect("Oui", "OK")
-                choose()
+                ChooseProduct(f, 1)
                 Assert.That(d.Seen.Last(), [Does].StartWith("TOUS LES FABRICANTS SONT A JOUR"))
                 Assert.That(File.ReadAllText(folder & "BrowserFromLocal.txt"), [Does].StartWith("AAA;Alpha;20240315;9;"))
                 Assert.That(Counter(f), [Is].EqualTo("000"))

@@ -2,22 +2,14 @@
 Imports System.Reflection
 Imports WinID_V5
 
-''' <summary>Shared steps of the tariff tests: folders, the web list, FrmMain opened as the user sees it.</summary>
+''' <summary>Shared steps of the tariff tests: the site's folders, the settings, the list, catalogues published.</summary>
 Friend Module TariffKit
-    Public Const Web As String = "http://tarif.pricing.example/tarifidV7/"
     ''' <summary>Julian days of 2024-03-15, 2023-06-01, 2022-01-01 at 0h.</summary>
     Public Const Jd20240315 As Double = 2460384.5, Jd20230601 As Double = 2460096.5, Jd20220101 As Double = 2459580.5
 
-    ''' <summary>A new empty folder under the test root, its path ending with "/".</summary>
-    Public Function NewFolder(name As String) As String
-        Dim p = Path.Combine(Harness.Root, name & "-" & Guid.NewGuid().ToString("N").Substring(0, 6))
-        Directory.CreateDirectory(p)
-        Return p & "/"
-    End Function
-
-    ''' <summary>Empties the site's tariff folder (lists and pieces), so a test sees only what it publishes.</summary>
-    Public Sub ClearTariffSite()
-        Dim p = Path.Combine(Harness.Site, "tarif.pricing.example", "tarifidV7")
+    ''' <summary>Empties a folder of the site (lists and pieces; the tariffs' by default), so a test sees only what it publishes.</summary>
+    Public Sub ClearTariffSite(Optional folder As String = "tarifidV7")
+        Dim p = Path.Combine(Harness.Site, "tarif.pricing.example", folder)
         If Directory.Exists(p) Then Directory.Delete(p, True)
     End Sub
 
@@ -29,49 +21,12 @@ Friend Module TariffKit
         Ini().DeleteOldTarif = True
     End Sub
 
-    ''' <summary>FrmMain shown, its load timer run (title set).</summary>
-    Public Function OpenMain() As FrmMain
-        Dim f As New FrmMain
-        f.Show()
-        Assert.That(WaitFor(Function() f.Text.StartsWith("Win ID V")), "FrmMain sans titre")
-        Return f
-    End Function
-
-    ''' <summary>Chooses an entry of the product list, as the user does.</summary>
-    Public Sub ChooseProduct(f As FrmMain, index As Integer)
-        CType(Member(f, "lstProducts"), ComboBox).SelectedIndex = index
-        Pump(100)
-    End Sub
-
-    ''' <summary>Clicks a button as a user: its ribbon tab is selected, or its backstage page shown, first.</summary>
-    Public Sub Click(owner As Object, name As String)
-        Dim b As Button = Member(owner, name)
-        Dim p = b.Parent
-        Do While p IsNot Nothing
-            If TypeOf p Is Telerik.WinControls.UI.RibbonTab Then CType(p, Telerik.WinControls.UI.RibbonTab).IsSelected = True
-            Dim view = TryCast(p.Parent, Telerik.WinControls.UI.RadRibbonBarBackstageView)
-            If view IsNot Nothing AndAlso TypeOf p Is Telerik.WinControls.UI.BackstageViewPage Then
-                If Not view.Visible Then view.ShowView()
-                view.SelectedItem = view.Items.OfType(Of Telerik.WinControls.UI.BackstageTabItem)().First(Function(t) t.Page Is p)
-            End If
-            p = p.Parent
-        Loop
-        Pump(50)
-        Assert.That(b.Visible AndAlso b.Enabled, name & " n'est pas cliquable")
-        b.PerformClick()
-        Pump(100)
-    End Sub
-
     Public Function Grid(f As FrmMain) As Telerik.WinControls.UI.RadGridView
         Return Member(f, "GridView")
     End Function
 
     Public Function Counter(f As FrmMain) As String
         Return Member(f, "lblcntBaseToLoad").Text
-    End Function
-
-    Public Function ResList() As List(Of Description)
-        Return Member("GeneralDeclarations", "ResCatalogList")
     End Function
 
     Public Function ListLine(code As String, name As String, tarifDate As String, version As String) As String
@@ -93,7 +48,6 @@ Public Class TariffFileJobs
     Public Sub Job01_StartCreatesSettingsThenReadsThemBack()
         Dim profile As String = Member("GeneralDeclarations", "AppDataFolderForWinID")
         If Directory.Exists(profile) Then Directory.Delete(profile, True)
-        Publish("setup", Path.Combine(Harness.BinDir, "WebSite.exe"))
         Dim iniFile = profile & "WinIDini.xml"
 
         Using d As New Dialogs()
@@ -111,20 +65,6 @@ Public Class TariffFileJobs
         Assert.That(Ini().SqlTimeOut, [Is].EqualTo(451), "second start reads the file")
         Assert.That(File.ReadAllText(iniFile), [Does].Contain("<SqlTimeOut>451</SqlTimeOut>"), "file kept")
     End Sub
-
-    ''' <summary>Runs Sub main; closes FrmMain once its title is set and returns that title.</summary>
-    Private Function StartProgram() As String
-        Dim title As String = Nothing
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   Dim f = Application.OpenForms.OfType(Of FrmMain)().FirstOrDefault(Function(x) x.Text.StartsWith("Win ID V"))
-                                   If f IsNot Nothing Then title = f.Text : f.Close()
-                               End Sub
-            t.Start()
-            Invoke("Main", "main")
-        End Using
-        Return title
-    End Function
 
     <Test>
     Public Sub Job02_SettingsPageSavesOnClose()
@@ -329,15 +269,13 @@ Public Class TariffFileJobs
         Dim f = OpenMain()
         Try
             Using d As New Dialogs()
-                d.OnForm = Sub(dlg)
-                               Dim g As DataGridView = Member(dlg, "grdFiles")
-                               For Each r As DataGridViewRow In g.Rows : listed.Add(CStr(r.Cells(0).Value)) : Next
-                               Click(dlg, "btnSelectAll")
-                               Click(dlg, "btnDeleteFiles")
-                               after = g.Rows.Count
-                               dlg.Close()
-                           End Sub
-                Click(f, "BtnDeleteTarif")
+                InDialog(d, f, "BtnDeleteTarif", Sub(dlg)
+                    Dim g As DataGridView = Member(dlg, "grdFiles")
+                    For Each r As DataGridViewRow In g.Rows : listed.Add(CStr(r.Cells(0).Value)) : Next
+                    Click(dlg, "btnSelectAll")
+                    Click(dlg, "btnDeleteFiles")
+                    after = g.Rows.Count
+                End Sub)
             End Using
         Finally
             f.Close()

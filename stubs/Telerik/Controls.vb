@@ -12,6 +12,13 @@ Namespace Telerik.WinControls.UI
         Public ReadOnly Property RootElement As New RadElement
         Public ReadOnly Property FormBehavior As New RadFormBehavior
         Public Property AllowAero As Boolean
+        ''' <summary>The form's product version, read as .NET Framework does (Mono's own reads a version attribute that compilers do not emit).</summary>
+        Public Shadows ReadOnly Property ProductVersion As String
+            Get
+                Dim info = CType(Attribute.GetCustomAttribute(Me.GetType().Assembly, GetType(Reflection.AssemblyInformationalVersionAttribute)), Reflection.AssemblyInformationalVersionAttribute)
+                Return If(info Is Nothing, Me.GetType().Assembly.GetName().Version.ToString(), info.InformationalVersion)
+            End Get
+        End Property
         ''' <summary>A modal form that disposes itself is closed instead (Mono would leave ShowDialog running).</summary>
         Protected Overrides Sub Dispose(disposing As Boolean)
             If disposing AndAlso Modal AndAlso Visible Then DialogResult = DialogResult.Cancel : Return
@@ -23,13 +30,6 @@ Namespace Telerik.WinControls.UI
 
     Public Class RadRibbonForm
         Inherits RadForm
-        ''' <summary>The form's product version, read as .NET Framework does (Mono's own reads a version attribute that compilers do not emit).</summary>
-        Public Shadows ReadOnly Property ProductVersion As String
-            Get
-                Dim info = CType(Attribute.GetCustomAttribute(Me.GetType().Assembly, GetType(Reflection.AssemblyInformationalVersionAttribute)), Reflection.AssemblyInformationalVersionAttribute)
-                Return If(info Is Nothing, Me.GetType().Assembly.GetName().Version.ToString(), info.InformationalVersion)
-            End Get
-        End Property
     End Class
 
     Public Class RadFormBehavior
