@@ -461,7 +461,7 @@ Partial Public Class FrmMain
             ' The file name is appended directly to the folder, so the stored folder paths must
             ' end with a separator. The same applies to Equiv_V2.xlsx below.
             WriteBrowser(IniElements.ElecIDV7Folder & "BrowserFromLocal.txt", LocCatalogList)
-        Else
+        ElseIf CurrentProduct = "TARIFIDV7" Then
             WriteBrowser(IniElements.TarifV7Folder & "BrowserFromLocal.txt", LocCatalogList)
         End If
 

@@ -295,6 +295,7 @@ Public Class FrmManageRebates
                 Exit Sub
             Else
                 Ws = ImportedWS
+                Wb = ImportedWB
                 wbView.ActiveWorkbook = ImportedWB
                 SaveRebates()
                 flgSave = False

@@ -18,7 +18,7 @@ Module Mixing
         ' The path is embedded as a SQL literal, so single quotes are doubled; C:\Price's\new.db
         ' becomes C:\Price''s\new.db. The attachment belongs to this connection and ends when it
         ' closes.
-        sqlcmd.CommandText = "ATTACH DATABASE '" & Replace(SourceFile, "'", "''") & "' AS 'NewDB'"
+        sqlcmd.CommandText = "ATTACH DATABASE '" & Replace(IO.Path.GetFullPath(SourceFile), "'", "''") & "' AS 'NewDB'"
         sqlcmd.ExecuteNonQuery()
 
         ' CREATE TABLE ... AS fails if the table exists. These are ordinary tables in the
@@ -190,7 +190,7 @@ Module Mixing
         ' SQLite refuses ATTACH inside an open transaction, so this must stay before
         ' BeginTransaction. It is also outside the Try, so a bad path throws to the caller instead
         ' of being returned as text.
-        sqlcmd.CommandText = "ATTACH DATABASE '" & Replace(SourceFile, "'", "''") & "' AS 'NewDB'"
+        sqlcmd.CommandText = "ATTACH DATABASE '" & Replace(IO.Path.GetFullPath(SourceFile), "'", "''") & "' AS 'NewDB'"
         sqlcmd.ExecuteNonQuery()
 
         Dim TransSQLite As SQLiteTransaction = cnxSqliteDB.BeginTransaction

@@ -47,12 +47,12 @@ Public Class DialogJobs
 
     ''' <summary>
     ''' Rebates.qdbr loaded into the sheet, a rate typed and saved, the sheet exported, a workbook whose rows differ refused by
-    ''' the integrity check, then an exported workbook with another rate imported and saved.
+    ''' the integrity check, then an exported workbook with another rate imported, saved and exported again.
     ''' </summary>
     <Test>
     Public Sub Job15_ManageRebates()
         CreateRebatesFile(Tar & "Rebates.qdbr", "ABC|Abc|R1|Remise 1|10", "ABC|Abc|R2|Remise 2|20", "DEF|Def|R1|Remise D|5")
-        Dim export = Data & "export.xlsx", bad = Data & "bad.xlsx", good = Data & "good.xlsx"
+        Dim export = Data & "export.xlsx", bad = Data & "bad.xlsx", good = Data & "good.xlsx", again = Data & "again.xlsx"
         Dim sheet As New List(Of String)
         Dim f = OpenMain()
         Using d As New Dialogs("OK", "OK", "OK")
@@ -76,6 +76,9 @@ Public Class DialogJobs
                 Using New FileAnswer(good)
                     Click(dlg, "btnImportExcel")
                 End Using
+                Using New FileAnswer(again)
+                    Click(dlg, "btnExportExcel")
+                End Using
                 Click(dlg, "btnQuit")
             End Sub)
             Assert.That(d.Seen.Count, [Is].EqualTo(3), String.Join(vbLf, d.Seen))
@@ -86,6 +89,9 @@ Public Class DialogJobs
         Assert.That(sheet, [Is].EqualTo({"ABC|Abc|R1|Remise 1|10", "||R2|Remise 2|20", "DEF|Def|R1|Remise D|5", "||||"}))
         Using wb As New XLWorkbook(export)
             Assert.That(wb.Worksheet(1).Cell("G4").GetDouble(), [Is].EqualTo(15), "export après la sauvegarde")
+        End Using
+        Using wb As New XLWorkbook(again)
+            Assert.That(wb.Worksheet(1).Cell("G5").GetDouble(), [Is].EqualTo(25), "export après l'import")
         End Using
         Dim rate = Function(code As String, rebate As String) Scalar(Tar & "Rebates.qdbr", "SELECT Rebate FROM Rebates WHERE ManufacturerCode = '" & code & "' AND RebateCode = '" & rebate & "'")
         Assert.That({rate("ABC", "R1"), rate("ABC", "R2"), rate("DEF", "R1")}, [Is].EqualTo({15, 25, 5}))

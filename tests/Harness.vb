@@ -154,11 +154,11 @@ Public Module Prog
         Loop While sw.ElapsedMilliseconds < ms
     End Sub
 
-    ''' <summary>A new empty folder under Harness.Root, its path ending with "/".</summary>
+    ''' <summary>A new empty folder under Harness.Root, its path ending with "\" as the settings page stores it.</summary>
     Public Function NewFolder(name As String) As String
         Dim p = Path.Combine(Harness.Root, name & "-" & Guid.NewGuid().ToString("N").Substring(0, 6))
         Directory.CreateDirectory(p)
-        Return p & "/"
+        Return p & "\"
     End Function
 
     Public Function Server() As String

@@ -121,6 +121,8 @@ Public Class SqlServerJobs
     <Test>
     Public Sub Job12_ObsoleteManufacturerRemovedFromSqlServer()
         Dim local = LocalTarif("Tarif12", "French_CI_AS")
+        Dim tar = NewFolder("tarifs12"), files = "ACME;Acme;20240101;1;100;1;100;100" & vbCrLf
+        File.WriteAllText(tar & "BrowserFromLocal.txt", files) : Ini().TarifV7Folder = tar
         Dim f = OpenMain()
         Using d As New Dialogs("Oui")
             ChooseProduct(f, 2)
@@ -134,6 +136,7 @@ Public Class SqlServerJobs
         Assert.That(Scalar(local, "SELECT count(*) FROM ColumnsDataMT WHERE IDInArticles = 10"), [Is].EqualTo(0))
         Assert.That(Scalar(local, "SELECT count(*) FROM Articles WHERE Manufacturer = 'ABC'"), [Is].EqualTo(2))
         Assert.That(Tags().ContainsKey("OLDM"), [Is].False)
+        Assert.That(File.ReadAllText(tar & "BrowserFromLocal.txt"), [Is].EqualTo(files), "la liste des fichiers du dossier Tarifs reste")
     End Sub
 
     ''' <summary>Rebates of the SQL Server database in the sheet, a rate typed into it and saved back.</summary>

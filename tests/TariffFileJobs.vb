@@ -289,7 +289,8 @@ Public Class TariffFileJobs
     Public Sub Job21_HelpOpensTheDocumentation()
         ' Mono's shell execute runs only programs (no document association): a recording program named
         ' DocWinID.chm on PATH stands in for the help viewer and shows what the button asked the shell to open.
-        Dim bin = NewFolder("bin21"), record = bin & "opened.txt"
+        ' The shell reads "\" in a path as a character: the folder is given to it with "/".
+        Dim bin = NewFolder("bin21").Replace("\", "/"), record = bin & "opened.txt"
         File.WriteAllText(bin & "DocWinID.chm", "#!/bin/sh" & vbLf & "echo opened > '" & record & "'" & vbLf)
         Diagnostics.Process.Start("chmod", "+x """ & bin & "DocWinID.chm""").WaitForExit()
         Dim oldPath = Environment.GetEnvironmentVariable("PATH")
