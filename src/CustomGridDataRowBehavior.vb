@@ -23,10 +23,8 @@ Public Class CustomGridDataRowBehavior
     End Function
 
     Private Sub timer_Tick(ByVal sender As Object, ByVal e As EventArgs)
-        Me.GridControl.CurrentRow = Me.GridControl.Rows(0)
-
         If Me.GridControl.CurrentColumn IsNot Nothing AndAlso Me.GridControl.CurrentColumn.Index <> 0 AndAlso Me.GridControl.CurrentColumn.Index <> 1 Then
-            For i As Integer = Me.GridControl.CurrentRow.Index + 1 To Me.GridControl.Rows.Count - 1
+            For i As Integer = 0 To Me.GridControl.Rows.Count - 1
                 ' Appending an empty string turns a null cell value into text before the
                 ' case-insensitive prefix test.
                 If (Me.GridControl.Rows(i).Cells(Me.GridControl.CurrentColumn.Name).Value & "").ToString().ToLower().StartsWith(searchPattern.ToLower()) Then

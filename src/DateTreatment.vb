@@ -54,7 +54,7 @@ Friend Module DateTreatment
 		End If
 
 		vbA2 = CLng(Math.Floor(annee / 100))
-		vbF2 = 2 - vbA2 + CLng(Math.Floor(vbA2 / 4)) * FLagJulien ' Ajout de la condition
+		vbF2 = (2 - vbA2 + CLng(Math.Floor(vbA2 / 4))) * FLagJulien ' Ajout de la condition
 
 		If annee < 0 Then
 			vbA = CInt(Math.Floor(365.25 * annee - 0.75))

@@ -5,10 +5,10 @@ Imports System.Data.SQLite
 
 Public Class FrmDefaultLayout
     ''' <summary>
-    ''' This connection reads the reference layout from GenericQDV7.qdb. Its relative path depends
-    ''' on the current directory, like the ATTACH below.
+    ''' This connection reads the reference layout from GenericQDV7.qdb in the program's folder,
+    ''' like the ATTACH below, whatever the current directory.
     ''' </summary>
-    Dim cnxForDefaultLayout As New SQLiteConnection("Datasource=GenericQDV7.qdb")
+    Dim cnxForDefaultLayout As New SQLiteConnection("Datasource=" & Path.Combine(AppFolder, "GenericQDV7.qdb"))
     Dim cmdForDefaultLayout As New SQLiteCommand("", cnxForDefaultLayout)
 
     Private Sub FrmDefaultLayout_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -61,6 +61,7 @@ Public Class FrmDefaultLayout
     End Sub
 
     Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnUpdate.Click
+        Dim CntErrors As Integer = 0
 
         If rbnTarifV7Folder.IsChecked Then
 
@@ -105,6 +106,7 @@ Public Class FrmDefaultLayout
                     ' the files already done updated. The user chooses whether to go on.
                     ResultFromFunction = RestoreDefaultLayout(DB, "SQLITE")
                     If ResultFromFunction <> "OK" Then
+                        CntErrors += 1
                         If RadMessageBox.Show("ERREUR" & dblcrlf & "Voulez vous continuer ?", "WIN ID", MessageBoxButtons.YesNo, Telerik.WinControls.RadMessageIcon.Error, ResultFromFunction) = DialogResult.No Then
                             Exit Sub
                         End If
@@ -127,6 +129,10 @@ Public Class FrmDefaultLayout
             End If
         End If
 
+        If CntErrors > 0 Then
+            RadMessageBox.Show("LA PRESENTATION STANDARD N'A PAS ETE RETABLIE POUR " & CntErrors & " BASE(S)", "WIN ID", MessageBoxButtons.OK, Telerik.WinControls.RadMessageIcon.Exclamation)
+            Exit Sub
+        End If
         RadMessageBox.Show("LA PRESENTATION STANDARD A ETE RETABLIE", "WIN ID", MessageBoxButtons.OK, Telerik.WinControls.RadMessageIcon.Info)
     End Sub
 
@@ -152,9 +158,9 @@ Public Class FrmDefaultLayout
             Try
                 cnx.Open()
 
-                ' The relative path resolves against the current directory, so GenericQDV7.qdb
-                ' must be found there for every target file.
-                cmdSqlite.CommandText = "ATTACH DATABASE 'GenericQDV7.qdb' AS 'LayoutDB'"
+                ' GenericQDV7.qdb is taken from the program's folder: the file dialog may have changed
+                ' the current directory.
+                cmdSqlite.CommandText = "ATTACH DATABASE '" & Replace(Path.Combine(AppFolder, "GenericQDV7.qdb"), "'", "''") & "' AS 'LayoutDB'"
                 cmdSqlite.ExecuteNonQuery()
 
                 'ON COPIE LA TABLE DE PRESENTATION STANDARD DANS UNE TABLE TEMPORAIRE
@@ -204,14 +210,22 @@ Public Class FrmDefaultLayout
                 ' Server. It is closed only in the Finally below.
                 SqliteReader = cmdForDefaultLayout.ExecuteReader
             Catch ex As Exception
+                cnxForDefaultLayout.Close()
                 Return (ex.Message)
             End Try
 
-            cnxTarifV7.Open()
             Dim SqlTransfo As SqlClient.SqlTransaction
-            ' Every row below is inserted under this one transaction, together with the DELETE. A
-            ' failure on any row restores the whole previous table.
-            SqlTransfo = cnxTarifV7.BeginTransaction()
+            Try
+                cnxTarifV7.Open()
+                ' Every row below is inserted under this one transaction, together with the DELETE. A
+                ' failure on any row restores the whole previous table.
+                SqlTransfo = cnxTarifV7.BeginTransaction()
+            Catch ex As Exception
+                SqliteReader.Close()
+                cnxForDefaultLayout.Close()
+                cnxTarifV7.Close()
+                Return (ex.Message)
+            End Try
 
             Try
                 SqlcmdForTarifV7.Transaction = SqlTransfo

@@ -102,10 +102,11 @@ Public Class FrmDeleteObsoletes
                 Progress.Text = "SUPPRESSION FABRICANT " & mancat.Name & " (" & code & ")"
                 ' Lets the progress text repaint between catalogues.
                 Application.DoEvents()
-                ' Takes every .qdb file whose name begins with the catalogue code.
+                ' Takes every .qdb file of this catalogue code: "ABC.qdb", "ABC [...].qdb", but not the
+                ' files of a longer code such as "ABCD".
                 Dim fichiersAsuppr() As String = System.IO.Directory.GetFiles(IniElements.TarifV7Folder, code & "*.qdb")
                 For Each fichier As String In fichiersAsuppr
-                    System.IO.File.Delete(fichier)
+                    If " [.".Contains(System.IO.Path.GetFileName(fichier).Substring(code.Length, 1)) Then System.IO.File.Delete(fichier)
                 Next
                 ' Each catalogue code is removed from all three lists, and every entry with that
                 ' code goes.

@@ -52,7 +52,7 @@ Partial Public Class FrmEquiv
         ' Goes bottom-up so deleting a row never shifts a row not yet checked. Rows above 5 are
         ' never touched.
         For FinalRowNumber = WsLocal.UsedRange.RowCount To 5 Step -1
-            CellNumber = WsLocal.Cells("$C$" & FinalRowNumber).Value.ToString.Trim
+            CellNumber = (WsLocal.Cells("$C$" & FinalRowNumber).Value & "").ToString.Trim
 
             ' Matches the whole trimmed value of column C, case-insensitive, anywhere in the web
             ' sheet's used range.
@@ -63,7 +63,7 @@ Partial Public Class FrmEquiv
         ' à partir de la dernière ligne du fichier local
         RowToImportNumber = 0
         For FinalRowNumber = WsWeb.UsedRange.RowCount To 5 Step -1
-            CellNumber = WsWeb.Cells("$C$" & FinalRowNumber).Value.ToString.Trim
+            CellNumber = (WsWeb.Cells("$C$" & FinalRowNumber).Value & "").ToString.Trim
             ' Recomputed each pass so every import lands after the current last row, e.g. 40 used
             ' rows gives row 41.
             RowToImportNumber = WsLocal.UsedRange.RowCount + 1
@@ -129,24 +129,27 @@ Partial Public Class FrmEquiv
 
     Private Sub FrmEquiv_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         wbequiv.GetLock()
-        ' NeedToSave is set only by a finished cell edit. The save button saves without asking;
-        ' any other close asks.
-        If NeedToSave Then
-            If SenderOfCommand = "btnSave" Then
-                WbLocal.Save()
-
-            Else
-                If (RadMessageBox.Show("Voulez vous enregistrer les modifications du fichier d'equivalences ?", "Win ID", MessageBoxButtons.YesNo) = DialogResult.Yes) Then
+        Try
+            ' NeedToSave is set only by a finished cell edit. The save button saves without asking;
+            ' any other close asks.
+            If NeedToSave Then
+                If SenderOfCommand = "btnSave" Then
                     WbLocal.Save()
+
+                Else
+                    If (RadMessageBox.Show("Voulez vous enregistrer les modifications du fichier d'equivalences ?", "Win ID", MessageBoxButtons.YesNo) = DialogResult.Yes) Then
+                        WbLocal.Save()
+                    End If
                 End If
             End If
-        End If
-        If WbLocal IsNot Nothing Then
-            WsLocal.Cells("$D$5").Activate()
-            WbLocal.Close()
-            WbWeb.Close()
-        End If
-        wbequiv.ReleaseLock()
+            If WbLocal IsNot Nothing Then
+                WsLocal.Cells("$D$5").Activate()
+                WbLocal.Close()
+                WbWeb.Close()
+            End If
+        Finally
+            wbequiv.ReleaseLock()
+        End Try
 
         ' The downloaded copy is removed on every close; only the local file is kept.
         If File.Exists(IniElements.ElecIDV7Folder & "EquivFromWeb_V2.xlsx") Then File.Delete(IniElements.ElecIDV7Folder & "EquivFromWeb_V2.xlsx")

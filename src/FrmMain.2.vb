@@ -203,34 +203,40 @@ Partial Public Class FrmMain
                 SqlcmdForTarifV7.Parameters("@srvproduct").Value = ""
 
                 SqlcmdForTarifV7.Parameters.Add("@provstr", SqlDbType.Text)
-                SqlcmdForTarifV7.Parameters("@provstr").Value = "UID=sa;PWD=<password>"
+                SqlcmdForTarifV7.Parameters("@provstr").Value = "UID=" & IniElements.RemoteTarif_DB_User & ";PWD=" & IniElements.RemoteTarif_DB_Pass
 
                 SqlcmdForTarifV7.CommandText = "sp_addlinkedserver"
-                SqlcmdForTarifV7.ExecuteNonQuery()
+                Try
+                    SqlcmdForTarifV7.ExecuteNonQuery()
 
-                SqlcmdForTarifV7.Parameters.Clear()
-                SqlcmdForTarifV7.Parameters.Add("@rmtsrvname", SqlDbType.Text)
-                SqlcmdForTarifV7.Parameters("@rmtsrvname").Value = "SOURCE_TARIF"
+                    SqlcmdForTarifV7.Parameters.Clear()
+                    SqlcmdForTarifV7.Parameters.Add("@rmtsrvname", SqlDbType.Text)
+                    SqlcmdForTarifV7.Parameters("@rmtsrvname").Value = "SOURCE_TARIF"
 
-                SqlcmdForTarifV7.Parameters.Add("@useself", SqlDbType.Text)
-                ' With useself False, the remote user and password below are used for the linked
-                ' server instead of the caller's own credentials.
-                SqlcmdForTarifV7.Parameters("@useself").Value = "False"
+                    SqlcmdForTarifV7.Parameters.Add("@useself", SqlDbType.Text)
+                    ' With useself False, the remote user and password below are used for the linked
+                    ' server instead of the caller's own credentials.
+                    SqlcmdForTarifV7.Parameters("@useself").Value = "False"
 
-                SqlcmdForTarifV7.Parameters.Add("@rmtuser", SqlDbType.Text)
-                SqlcmdForTarifV7.Parameters("@rmtuser").Value = "sa"
+                    SqlcmdForTarifV7.Parameters.Add("@rmtuser", SqlDbType.Text)
+                    SqlcmdForTarifV7.Parameters("@rmtuser").Value = IniElements.RemoteTarif_DB_User
 
-                SqlcmdForTarifV7.Parameters.Add("@rmtpassword", SqlDbType.Text)
-                SqlcmdForTarifV7.Parameters("@rmtpassword").Value = "<password>"
+                    SqlcmdForTarifV7.Parameters.Add("@rmtpassword", SqlDbType.Text)
+                    SqlcmdForTarifV7.Parameters("@rmtpassword").Value = IniElements.RemoteTarif_DB_Pass
 
-                SqlcmdForTarifV7.CommandText = "sp_addlinkedsrvlogin"
-                SqlcmdForTarifV7.ExecuteNonQuery()
+                    SqlcmdForTarifV7.CommandText = "sp_addlinkedsrvlogin"
+                    SqlcmdForTarifV7.ExecuteNonQuery()
 
-                SqlcmdForTarifV7.Parameters.Clear()
-                ' CommandType is put back to Text so later use of the shared command is not run as
-                ' a stored procedure.
-                SqlcmdForTarifV7.CommandType = CommandType.Text
-                cnxTarifV7.Close()
+                Catch ex As Exception
+                    RadMessageBox.Show("CREATION DU SERVEUR LIE SOURCE_TARIF IMPOSSIBLE.", "ERREUR", MessageBoxButtons.OK, RadMessageIcon.Error, ex.Message)
+                    Exit Sub
+                Finally
+                    SqlcmdForTarifV7.Parameters.Clear()
+                    ' CommandType is put back to Text so later use of the shared command is not run as
+                    ' a stored procedure.
+                    SqlcmdForTarifV7.CommandType = CommandType.Text
+                    cnxTarifV7.Close()
+                End Try
 
                 ResultFromFunction = FillCatListForSql(CompleteRemoteDBName, WebCatalogList)
                 If Not ResultFromFunction = "OK" Then

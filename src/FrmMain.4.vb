@@ -38,10 +38,10 @@ Partial Public Class FrmMain
         Application.DoEvents()
         If HasRebates Then
             Dim NewDate As DateTime = Now
-            ' The timestamp makes every backup name unique, so repeated runs never overwrite an
-            ' earlier .sav file.
-            Dim SaveFileName As String = NewDate.ToString("yyyy-MM-dd hh-mm-ss")
-            File.Copy(IniElements.TarifV7Folder & "\Rebates.qdbr", IniElements.TarifV7Folder & "\Rebates " & SaveFileName & ".sav")
+            ' The 24-hour timestamp makes the backup names sort by time; a second run within the
+            ' same second replaces the backup it made.
+            Dim SaveFileName As String = NewDate.ToString("yyyy-MM-dd HH-mm-ss")
+            File.Copy(IniElements.TarifV7Folder & "\Rebates.qdbr", IniElements.TarifV7Folder & "\Rebates " & SaveFileName & ".sav", True)
             Dim OldFilesInfo As New DirectoryInfo(IniElements.TarifV7Folder)
             Dim FileName As String = Nothing
             Dim OldFiles As New List(Of String)
@@ -266,10 +266,10 @@ Partial Public Class FrmMain
                     'MODIFICATION CONNEXION INTERNET GALTENEX V7 (02/02/2023)
                     'Modification connexion internet GALTENEX UNIQUEMENT
                     If IsGaltenex Then
+                        Dim TmpSqliteCmd2 As New SqliteCommand("", SqliteCnx)
                         Try
                             SqliteCnx.ConnectionString = "Data Source=" & IniElements.TarifV7Folder & NewFileName
                             SqliteCnx.Open()
-                            Dim TmpSqliteCmd2 As New SqliteCommand("", SqliteCnx)
                             TmpSqliteCmd2.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#BASEKIND#'"
                             If IsNothing(TmpSqliteCmd2.ExecuteScalar) Then
                                 TmpSqliteCmd2.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#BASEKIND#', 'PUBLIC')"
@@ -298,7 +298,7 @@ Partial Public Class FrmMain
                         Catch ex As Exception
                             RadMessageBox.Show("Impossible de mettre à jour les informations de sécurité", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Error, ex.Message)
                         Finally
-                            sqliteCmd.Dispose()
+                            TmpSqliteCmd2.Dispose()
                             SqliteCnx.Close()
                         End Try
                     End If
@@ -328,11 +328,11 @@ Partial Public Class FrmMain
                         queryList.Add("UPDATE FieldNames SET ParentName = '{FR}" & txtMTDestinationHeader.Text.Trim.Replace("'", "''") & "' WHERE ParentName = '{FR}" & txtMTOriginalHeader.Text.Trim.Replace("'", "''") & "'")
                         SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE ColumnsDataMT SET SetOfFields = '" & txtDestinationMTSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalMTSetOfField.Text.Trim.Replace("'", "''") & "'")
-                        ' All updates are run by one SqliteTransac call. On failure, Exit Sub
-                        ' leaves without the end-of-download cleanup.
+                        ' All updates are run by one SqliteTransac call. On failure, the download
+                        ' stops through the end-of-download cleanup.
                         ResultFromFunction = Functions.SqliteTransac(queryList, SqliteCnx.ConnectionString)
                         If ResultFromFunction <> "OK" Then
-                            MessageBox.Show("ERREUR DE TRANSACTION" & dblcrlf & ResultFromFunction, "ERREUR", MessageBoxButtons.OK, MessageBoxIcon.Error) : Exit Sub
+                            MessageBox.Show("ERREUR DE TRANSACTION" & dblcrlf & ResultFromFunction, "ERREUR", MessageBoxButtons.OK, MessageBoxIcon.Error) : SqliteCnx.Close() : GoTo EndOfDownload
                         End If
                         SqliteReader11.Close()
                         SqliteCnx.Close()
@@ -363,7 +363,7 @@ Partial Public Class FrmMain
                         queryList.Add("UPDATE ColumnsDataWF SET SetOfFields = '" & txtDestinationWFSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalWFSetOfField.Text.Trim.Replace("'", "''") & "'")
                         ResultFromFunction = Functions.SqliteTransac(queryList, SqliteCnx.ConnectionString)
                         If ResultFromFunction <> "OK" Then
-                            MessageBox.Show("ERREUR DE TRANSACTION" & dblcrlf & ResultFromFunction, "ERREUR", MessageBoxButtons.OK, MessageBoxIcon.Error) : Exit Sub
+                            MessageBox.Show("ERREUR DE TRANSACTION" & dblcrlf & ResultFromFunction, "ERREUR", MessageBoxButtons.OK, MessageBoxIcon.Error) : SqliteCnx.Close() : GoTo EndOfDownload
                         End If
                         SqliteReader11.Close()
                         SqliteCnx.Dispose()
@@ -386,7 +386,12 @@ Partial Public Class FrmMain
                                     Dim testcnx As New SQLiteConnection("Datasource=" & oldfiles(u))
                                     If testcnx.State = ConnectionState.Open Then MsgBox("la connection est ouverte")
                                 Finally
-                                    File.Delete(oldfiles(u))
+                                    ' The second attempt is reported, not thrown: the download goes on.
+                                    Try
+                                        File.Delete(oldfiles(u))
+                                    Catch ex As Exception
+                                        RadMessageBox.Show("ERREUR SUR LE FICHIER " & oldfiles(u), "WINID", MessageBoxButtons.OK, RadMessageIcon.Error, ex.Message)
+                                    End Try
                                 End Try
                             Next
                         End If

@@ -294,6 +294,11 @@ Suivant:    index += 1
             End If
         End If
 Suivant2:
+        ' A failed download or mix of the time base puts the user's base back.
+        If System.IO.File.Exists(IniElements.TarifV7Folder & "Base Temps_Old.qdb") Then
+            File.Copy(IniElements.TarifV7Folder & "Base Temps_Old.qdb", IniElements.TarifV7Folder & "Base temps.qdb", True)
+            File.Delete(IniElements.TarifV7Folder & "Base Temps_Old.qdb")
+        End If
         ProgressBar1.Text = "FIN DE TELECHARGEMENT"
         ProgressBar1.Value1 = 0
         ProgressBar2.Value1 = 0

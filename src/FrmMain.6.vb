@@ -175,8 +175,13 @@ Partial Public Class FrmMain
         ' Skipped during initialisation so that loading the page neither tests the ElecID
         ' connection nor marks the settings as changed.
         If IamInInitialisation = False Then
-            InitConnexionsElecID(True)
+            ResultFromFunction = InitConnexionsElecID(True)
             SomethingAsChanged = True
+            ' An unreachable database is reported and the transfer switched off again.
+            If chkTransferElecIDV7.Checked AndAlso ResultFromFunction <> "OK" Then
+                RadMessageBox.Show("Erreur de connexion", "ERREUR", MessageBoxButtons.OK, RadMessageIcon.Error, ResultFromFunction)
+                chkTransferElecIDV7.Checked = False
+            End If
         End If
 
     End Sub
@@ -189,7 +194,7 @@ Partial Public Class FrmMain
             RadMessageBox.Show("Veuillez entrer une valeur numérique", "ERROR", MessageBoxButtons.OK, RadMessageIcon.Error)
             txtTimeOutSqlCmd.Text = 300
         Else
-            IniElements.SqlTimeOut = Convert.ToInt64(txtTimeOutSqlCmd.Text.Trim)
+            IniElements.SqlTimeOut = CLng(txtTimeOutSqlCmd.Text.Trim)
             SomethingAsChanged = True
         End If
     End Sub

@@ -7,7 +7,7 @@ Public Class FrmManageRebates
     Dim CurrentManCode As String = Nothing
     Dim SqliteCmdForRebates As New SQLiteCommand("", cnxRebatesForSqlite)
     Dim SqlServerCmdForRebates As New SqlCommand("", cnxTarifV7)
-    Dim Wb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbook("Rebates.xlsx")
+    Dim Wb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbook(IO.Path.Combine(AppFolder, "Rebates.xlsx"))
     Dim Ws As SpreadsheetGear.IWorksheet = Wb.Sheets(0)
     Dim CurrentWbRow As Long = 0
     Dim ManCode As String = Nothing
@@ -67,7 +67,7 @@ Public Class FrmManageRebates
     ''' keeps rows read from one database from being written to the other.
     ''' </summary>
     Private Sub rbnSqlite_CheckStateChanged(sender As Object, e As EventArgs) Handles rbnSqlite.CheckStateChanged
-        Wb = SpreadsheetGear.Factory.GetWorkbook("Rebates.xlsx")
+        Wb = SpreadsheetGear.Factory.GetWorkbook(IO.Path.Combine(AppFolder, "Rebates.xlsx"))
         Ws = Wb.Sheets(0)
         btnExportExcel.Enabled = False
         btnImportExcel.Enabled = False
@@ -75,7 +75,7 @@ Public Class FrmManageRebates
         btnSave.Enabled = False
     End Sub
     Private Sub btnLoadRebates_Click(sender As Object, e As EventArgs) Handles btnLoadRebates.Click
-        Wb = SpreadsheetGear.Factory.GetWorkbook("Rebates.xlsx", System.Globalization.CultureInfo.InvariantCulture)
+        Wb = SpreadsheetGear.Factory.GetWorkbook(IO.Path.Combine(AppFolder, "Rebates.xlsx"), System.Globalization.CultureInfo.InvariantCulture)
         Ws = Wb.Sheets(0)
         Wb.WorkbookSet.BackgroundCalculation = False
         ' Row 4 is the first data row. Save and the integrity check start at the same row.
@@ -84,57 +84,60 @@ Public Class FrmManageRebates
         ' The view is locked while cells are filled and released before the new workbook is
         ' attached to it.
         wbView.GetLock()
-        If rbnSqlite.IsChecked = True Then
-            cnxRebatesForSqlite.Open()
-            SqliteCmdForRebates = New SQLiteCommand("", cnxRebatesForSqlite)
-            SqliteCmdForRebates.CommandText = "SELECT reb.ManufacturerCode, head.ManufacturerName, reb.RebateCode, reb.RebateLabel, reb.Rebate " &
-                                         "FROM Rebates AS reb INNER JOIN Rebates_Header AS head ON reb.ManufacturerCode = head.ManufacturerCode " &
-                                         "ORDER BY reb.ManufacturerCode"
-            SqliteReader = SqliteCmdForRebates.ExecuteReader
-            Do While SqliteReader.Read
-                ' Code and name are written only on the first row of each manufacturer, and B and
-                ' C stay empty below it. This relies on the ORDER BY keeping a manufacturer's rows
-                ' together. Save and the integrity check carry the last non-empty code downward.
-                If PreviousManCode <> SqliteReader.Item("ManufacturerCode") Then
-                    PreviousManCode = CStr(SqliteReader.Item("ManufacturerCode"))
-                    Ws.Cells("$B$" & CurrentRow).Value = PreviousManCode
-                    Ws.Cells("$C$" & CurrentRow).Value = SqliteReader.Item("ManufacturerName")
-                End If
-                Ws.Cells("$E$" & CurrentRow).Value = SqliteReader.Item("RebateCode")
-                Ws.Cells("$F$" & CurrentRow).Value = SqliteReader.Item("RebateLabel")
-                Ws.Cells("$G$" & CurrentRow).Value = SqliteReader.Item("Rebate")
-                CurrentRow += 1
-            Loop
-            SqliteReader.Close()
+        Try
+            If rbnSqlite.IsChecked = True Then
+                cnxRebatesForSqlite.Open()
+                SqliteCmdForRebates = New SQLiteCommand("", cnxRebatesForSqlite)
+                SqliteCmdForRebates.CommandText = "SELECT reb.ManufacturerCode, head.ManufacturerName, reb.RebateCode, reb.RebateLabel, reb.Rebate " &
+                                             "FROM Rebates AS reb INNER JOIN Rebates_Header AS head ON reb.ManufacturerCode = head.ManufacturerCode " &
+                                             "ORDER BY reb.ManufacturerCode"
+                SqliteReader = SqliteCmdForRebates.ExecuteReader
+                Do While SqliteReader.Read
+                    ' Code and name are written only on the first row of each manufacturer, and B and
+                    ' C stay empty below it. This relies on the ORDER BY keeping a manufacturer's rows
+                    ' together. Save and the integrity check carry the last non-empty code downward.
+                    If PreviousManCode <> SqliteReader.Item("ManufacturerCode") Then
+                        PreviousManCode = CStr(SqliteReader.Item("ManufacturerCode"))
+                        Ws.Cells("$B$" & CurrentRow).Value = PreviousManCode
+                        Ws.Cells("$C$" & CurrentRow).Value = SqliteReader.Item("ManufacturerName")
+                    End If
+                    Ws.Cells("$E$" & CurrentRow).Value = SqliteReader.Item("RebateCode")
+                    Ws.Cells("$F$" & CurrentRow).Value = SqliteReader.Item("RebateLabel")
+                    Ws.Cells("$G$" & CurrentRow).Value = SqliteReader.Item("Rebate")
+                    CurrentRow += 1
+                Loop
+                SqliteReader.Close()
+                cnxRebatesForSqlite.Close()
+            Else
+                cnxTarifV7.Open()
+                SqlcmdForTarifV7.CommandText = "SELECT reb.ManufacturerCode, head.ManufacturerName, reb.RebateCode, reb.RebateLabel, reb.Rebate " &
+                                             "FROM Rebates AS reb INNER JOIN Rebates_Header AS head ON reb.ManufacturerCode = head.ManufacturerCode " &
+                                             "ORDER BY reb.ManufacturerCode, reb.RebateCode"
+                SqlReaderForTarifV7 = SqlcmdForTarifV7.ExecuteReader()
+                Do While SqlReaderForTarifV7.Read
+                    If PreviousManCode <> SqlReaderForTarifV7.Item("ManufacturerCode") Then
+                        PreviousManCode = SqlReaderForTarifV7.Item("ManufacturerCode")
+                        Ws.Cells("$B$" & CurrentRow).Value = PreviousManCode
+                        Ws.Cells("$C$" & CurrentRow).Value = SqlReaderForTarifV7.Item("ManufacturerName")
+                    End If
+                    Ws.Cells("$E$" & CurrentRow).Value = SqlReaderForTarifV7.Item("RebateCode")
+                    Ws.Cells("$F$" & CurrentRow).Value = SqlReaderForTarifV7.Item("RebateLabel")
+                    Ws.Cells("$G$" & CurrentRow).Value = SqlReaderForTarifV7.Item("Rebate")
+                    CurrentRow += 1
+                Loop
+            End If
+            ' Only the rebate rates in column G from row 4 down stay editable. The used range's row
+            ' count is taken as the last row number here and in the other loops, which holds while the
+            ' used range starts at row 1.
+            Ws.Cells.Locked = True
+            Ws.Cells("$G$4:$G$" & Ws.UsedRange.RowCount).Locked = False
+            Ws.ProtectContents = True
+        Finally
+            wbView.ReleaseLock()
+            cnxTarifV7.Close()
             cnxRebatesForSqlite.Close()
-        Else
-            cnxTarifV7.Open()
-            SqlcmdForTarifV7.CommandText = "SELECT reb.ManufacturerCode, head.ManufacturerName, reb.RebateCode, reb.RebateLabel, reb.Rebate " &
-                                         "FROM Rebates AS reb INNER JOIN Rebates_Header AS head ON reb.ManufacturerCode = head.ManufacturerCode " &
-                                         "ORDER BY reb.ManufacturerCode, reb.RebateCode"
-            SqlReaderForTarifV7 = SqlcmdForTarifV7.ExecuteReader()
-            Do While SqlReaderForTarifV7.Read
-                If PreviousManCode <> SqlReaderForTarifV7.Item("ManufacturerCode") Then
-                    PreviousManCode = SqlReaderForTarifV7.Item("ManufacturerCode")
-                    Ws.Cells("$B$" & CurrentRow).Value = PreviousManCode
-                    Ws.Cells("$C$" & CurrentRow).Value = SqlReaderForTarifV7.Item("ManufacturerName")
-                End If
-                Ws.Cells("$E$" & CurrentRow).Value = SqlReaderForTarifV7.Item("RebateCode")
-                Ws.Cells("$F$" & CurrentRow).Value = SqlReaderForTarifV7.Item("RebateLabel")
-                Ws.Cells("$G$" & CurrentRow).Value = SqlReaderForTarifV7.Item("Rebate")
-                CurrentRow += 1
-            Loop
-        End If
-        ' Only the rebate rates in column G from row 4 down stay editable. The used range's row
-        ' count is taken as the last row number here and in the other loops, which holds while the
-        ' used range starts at row 1.
-        Ws.Cells.Locked = True
-        Ws.Cells("$G$4:$G$" & Ws.UsedRange.RowCount).Locked = False
-        Ws.ProtectContents = True
-        wbView.ReleaseLock()
+        End Try
         wbView.ActiveWorkbook = Wb
-        cnxTarifV7.Close()
-        cnxRebatesForSqlite.Close()
         btnExportExcel.Enabled = True
         btnImportExcel.Enabled = True
         btnIntegrity.Enabled = True
@@ -218,16 +221,18 @@ Public Class FrmManageRebates
                 Next
                 SqliteTrnForRebates.Commit()
             Catch ex As Exception
-                SqliteTrnForRebates.Rollback()
+                ' The transaction is still Nothing when the file could not be opened.
+                If SqliteTrnForRebates IsNot Nothing Then SqliteTrnForRebates.Rollback()
                 Return ex.Message
             Finally
                 cnxRebatesForSqlite.Close()
                 SqliteCmdForRebates = Nothing
             End Try
         Else
-            cnxTarifV7.Open()
-            Dim SqlServerTrnForRebates As SqlTransaction = cnxTarifV7.BeginTransaction
+            Dim SqlServerTrnForRebates As SqlTransaction = Nothing
             Try
+                cnxTarifV7.Open()
+                SqlServerTrnForRebates = cnxTarifV7.BeginTransaction
                 SqlcmdForTarifV7.Transaction = SqlServerTrnForRebates
                 Dim EndOfWorkbookLoop As Integer = Ws.UsedRange.RowCount
                 For CurrentRow As Integer = 4 To EndOfWorkbookLoop
@@ -251,7 +256,7 @@ Public Class FrmManageRebates
                 Next
                 SqlServerTrnForRebates.Commit()
             Catch ex As Exception
-                SqlServerTrnForRebates.Rollback()
+                If SqlServerTrnForRebates IsNot Nothing Then SqlServerTrnForRebates.Rollback()
                 Return ex.Message
             Finally
                 cnxTarifV7.Close()
@@ -297,7 +302,12 @@ Public Class FrmManageRebates
                 Ws = ImportedWS
                 Wb = ImportedWB
                 wbView.ActiveWorkbook = ImportedWB
-                SaveRebates()
+                ResultFromFunction = SaveRebates()
+                If ResultFromFunction <> "OK" Then
+                    RadMessageBox.Show("ERREUR DE SAUVEGARDE", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Error, ResultFromFunction)
+                    flgSave = True
+                    Exit Sub
+                End If
                 flgSave = False
                 RadMessageBox.Show("Import OK", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Info)
             End If
@@ -331,7 +341,7 @@ Public Class FrmManageRebates
     ''' </summary>
     Private Function RebatesIntégrity(ImportedWS As SpreadsheetGear.IWorksheet) As String
         ' Protection is lifted because the key columns AA and AB were locked with every other cell
-        ' at load.
+        ' at load. Both are cleared and protection is set back before each return.
         Ws.ProtectContents = False
         Dim NumberOfTreatedRecords As Short = 100
         Dim LoopLevel As Long = 0
@@ -378,6 +388,7 @@ Public Class FrmManageRebates
                 ProgressBar.Value1 = 0
                 ProgressBar.Text = "FIN DE TRAITEMENT"
                 Application.DoEvents()
+                Ws.Cells("$AA$1:$AB$" & Ws.UsedRange.RowCount).Value = Nothing : Ws.ProtectContents = True
                 Return "ERROR"
             End If
             If LoopLevel < ProgressBar.Maximum And LoopLevel > 0 AndAlso LoopLevel Mod NumberOfTreatedRecords = 0 Then
@@ -395,6 +406,7 @@ Public Class FrmManageRebates
                 ProgressBar.Value1 = 0
                 ProgressBar.Text = "FIN DE TRAITEMENT"
                 Application.DoEvents()
+                Ws.Cells("$AA$1:$AB$" & Ws.UsedRange.RowCount).Value = Nothing : Ws.ProtectContents = True
                 Return "ERROR"
             End If
             If LoopLevel < ProgressBar.Maximum And LoopLevel > 0 AndAlso LoopLevel Mod NumberOfTreatedRecords = 0 Then
@@ -406,6 +418,7 @@ Public Class FrmManageRebates
         ProgressBar.Value1 = 0
         ProgressBar.Text = "FIN DE TRAITEMENT"
         Application.DoEvents()
+        Ws.Cells("$AA$1:$AB$" & Ws.UsedRange.RowCount).Value = Nothing : Ws.ProtectContents = True
         Return "OK"
     End Function
 

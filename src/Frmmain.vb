@@ -26,12 +26,13 @@ Partial Public Class FrmMain
 
     Private Sub RibbonBtn_Help_Click(sender As Object, e As EventArgs)
         Dim proc As New Process
-        ' The relative file name is resolved against the current working directory and opened
-        ' through its shell file association.
-        Dim startInfo As New ProcessStartInfo("DocWinID.chm")
+        ' The help file is taken from the program's folder, whatever the working directory, and
+        ' opened through its shell file association.
+        Dim startInfo As New ProcessStartInfo(IO.Path.Combine(AppFolder, "DocWinID.chm"))
         startInfo.Verb = "open"
         proc.StartInfo = startInfo
         proc.Start()
+        proc.Dispose()
     End Sub
 
     Private Sub FrmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -38,7 +38,11 @@ Module Main
         End Try
         Directory.CreateDirectory(TempFolder)
         If File.Exists(TempFolder & "WinID_setup.exe") Then File.Delete(TempFolder & "WinID_setup.exe")
-        My.Computer.Network.DownloadFile("http://www.pricing.example/medias/winid_Setup.exe", TempFolder & "WinID_setup.exe")
+        ' Without the network the setup is missing, and VerifyNewVersion reports it below.
+        Try
+            My.Computer.Network.DownloadFile("http://www.pricing.example/medias/winid_Setup.exe", TempFolder & "WinID_setup.exe")
+        Catch ex As Exception
+        End Try
 
         ResultFromFunction = VerifyNewVersion()
         If ResultFromFunction.Contains("ERROR") Then
@@ -140,9 +144,9 @@ Module Main
                     SourceEquivRow = RowSource.Rows.Row + 1
 
                     LastSourceCodeFab = wsSource.Cells("D" & SourceEquivRow).Value
-                    LastSourceCodeFab = LastSourceCodeFab.Substring(0, LastSourceCodeFab.IndexOf("[") - 1)
+                    LastSourceCodeFab = Split(LastSourceCodeFab, "[")(0).Trim
                     ActualSourceCodeFab = wsSource.Cells("B" & SourceEquivRow).Value
-                    ActualSourceCodeFab = ActualSourceCodeFab.Substring(0, ActualSourceCodeFab.IndexOf("[") - 1)
+                    ActualSourceCodeFab = Split(ActualSourceCodeFab, "[")(0).Trim
                     If LastSourceCodeFab <> ActualSourceCodeFab Then wsTemplate.Cells("D" & CountRowForEquiv).Value = LastSourceCodeFab
                 End If
             Next
@@ -172,6 +176,7 @@ Module Main
             Return Nothing
         End If
 
+        If Not File.Exists(assemblyPath) Then Return Nothing
         Dim MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Return MyAssembly
 
@@ -215,6 +220,7 @@ Module Main
         Try
             QDVKey = QDVKey.OpenSubKey("QDV7 Estimates\shell\open\command", False)
             Dim QDVCommand As String = CStr(QDVKey.GetValue(""))
+            QDVKey.Close()
 
 
             For PrintPos As Int16 = 1 To QDVCommand.Length - 1
@@ -239,6 +245,7 @@ Module Main
         Try
             QDVKey = QDVKey.OpenSubKey("QDV7 Estimates\shell\open\command", False)
             Dim QDVCommand As String = CStr(QDVKey.GetValue(""))
+            QDVKey.Close()
 
 
             For PrintPos As Int16 = 1 To QDVCommand.Length - 1

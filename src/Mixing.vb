@@ -13,21 +13,20 @@ Module Mixing
         ' System.Data.SQLite counts CommandTimeout in seconds, so each statement may run for 50
         ' minutes.
         sqlcmd.CommandTimeout = 3000
-        cnxSqliteDB.Open()
-
-        ' The path is embedded as a SQL literal, so single quotes are doubled; C:\Price's\new.db
-        ' becomes C:\Price''s\new.db. The attachment belongs to this connection and ends when it
-        ' closes.
-        sqlcmd.CommandText = "ATTACH DATABASE '" & Replace(IO.Path.GetFullPath(SourceFile), "'", "''") & "' AS 'NewDB'"
-        sqlcmd.ExecuteNonQuery()
-
-        ' CREATE TABLE ... AS fails if the table exists. These are ordinary tables in the
-        ' destination file, so those from a previous run are still there.
-        sqlcmd.CommandText = "DROP TABLE IF EXISTS BigLocalTable;" _
-                        & "DROP TABLE IF EXISTS BigWebTable;"
-        sqlcmd.ExecuteNonQuery()
-
         Try
+            cnxSqliteDB.Open()
+
+            ' The path is embedded as a SQL literal, so single quotes are doubled; C:\Price's\new.db
+            ' becomes C:\Price''s\new.db. The attachment belongs to this connection and ends when it
+            ' closes.
+            sqlcmd.CommandText = "ATTACH DATABASE '" & Replace(IO.Path.GetFullPath(SourceFile), "'", "''") & "' AS 'NewDB'"
+            sqlcmd.ExecuteNonQuery()
+
+            ' CREATE TABLE ... AS fails if the table exists. These are ordinary tables in the
+            ' destination file, so those from a previous run are still there.
+            sqlcmd.CommandText = "DROP TABLE IF EXISTS BigLocalTable;" _
+                            & "DROP TABLE IF EXISTS BigWebTable;"
+            sqlcmd.ExecuteNonQuery()
 
             '----------------------
             ' On cree les grandes tables locales et les grandes tables web
@@ -91,7 +90,8 @@ Module Mixing
             ' CurrencyOfForcedPrice, TakeForcedSellingPrice, AlterDate, LastUserInformation,
             ' EmbeddedExcel, EmbeddedWord, MaterialKindID, Rebate, the MT coefficients and forced
             ' MT fields, and every WF column keep their local value. When several web rows share
-            ' an LReference, each subquery takes one of them, and SQLite does not define which.
+            ' an LReference, each subquery takes one of them, and SQLite does not define which, so
+            ' the extended fields are written further down from the web rows themselves.
             sqlcmd.ExecuteNonQuery()
 
             '------------------------------
@@ -108,10 +108,12 @@ Module Mixing
             sqlcmd.CommandText = "INSERT INTO Articles (RowID, Description, Reference, Family, UserDefinedField, Manufacturer, Unit, ForcedSellingPricePerUnit, CurrencyOfForcedPrice, TakeForcedSellingPrice, " _
                                 & "ArticleDate, AlterDate, LastUserInformation, DatabasePath, DatabaseSource, EmbeddedExcel, EmbeddedWord, LReference, LDescription) " _
                                 & "SELECT RowID, Description, Reference, Family, UserDefinedField, Manufacturer, Unit, ForcedSellingPricePerUnit, CurrencyOfForcedPrice, TakeForcedSellingPrice, " _
-                                & "ArticleDate, AlterDate, LastUserInformation, DatabasePath, DatabaseSource, EmbeddedExcel, EmbeddedWord, LReference, LDescription FROM BigLocalTable"
+                                & "ArticleDate, AlterDate, LastUserInformation, DatabasePath, DatabaseSource, EmbeddedExcel, EmbeddedWord, LReference, LDescription FROM BigLocalTable " _
+                                & "WHERE RowID IN (SELECT MIN(RowID) FROM BigLocalTable GROUP BY LReference)"
             ' RowID here is BigLocalTable's own implicit rowid, because the articles' former RowID
-            ' was never selected into it. Articles are therefore renumbered, and the child inserts
-            ' below take the same value so their IDInArticles still point at the right article.
+            ' was never selected into it. An article has one row per combination of its child rows,
+            ' so it is written once, under the lowest rowid of its LReference, and the child inserts
+            ' below take that value so their IDInArticles still point at the right article.
             sqlcmd.ExecuteNonQuery()
 
             '------------------------------------
@@ -124,7 +126,7 @@ Module Mixing
             ' On insert la nouvelle table columnsdataMT
             '------------------------------------
             sqlcmd.CommandText = "INSERT INTO ColumnsDataMT (SetOfFields, IDInArticles, CostPerUnitMT, CurrencyMT, MaterialKindID, Rebate, RebateCode, CoefficientMT, ForcedSellingCoefficientMT, ForcedSellingPricePerUnitMT, CurrencyOfForcedPriceMT, TakeForcedSellingPriceMT) " _
-                                & "SELECT SetOfFieldsMT, RowID, CostPerUnitMT, CurrencyMT, MaterialKindID, Rebate, RebateCode, CoefficientMT, ForcedSellingCoefficientMT, ForcedSellingPricePerUnitMT, CurrencyOfForcedPriceMT, TakeForcedSellingPriceMT FROM BigLocalTable WHERE SetOfFieldsMT IS NOT NULL"
+                                & "SELECT DISTINCT SetOfFieldsMT, (SELECT MIN(B.RowID) FROM BigLocalTable AS B WHERE B.LReference = BigLocalTable.LReference), CostPerUnitMT, CurrencyMT, MaterialKindID, Rebate, RebateCode, CoefficientMT, ForcedSellingCoefficientMT, ForcedSellingPricePerUnitMT, CurrencyOfForcedPriceMT, TakeForcedSellingPriceMT FROM BigLocalTable WHERE SetOfFieldsMT IS NOT NULL"
             ' Articles without an MT row carry NULL in SetOfFieldsMT from the LEFT JOIN, so no
             ' empty MT rows are written. WF and extended fields below follow the same rule.
             sqlcmd.ExecuteNonQuery()
@@ -139,7 +141,7 @@ Module Mixing
             ' On insert la nouvelle table columnsdataWF
             '------------------------------------
             sqlcmd.CommandText = "INSERT INTO ColumnsDataWF (SetOfFields, IDInArticles, TimePerUnit, TimeKindID, CoefficientWF, ForcedSellingCoefficientWF, ForcedSellingPricePerUnitWF, CurrencyOfForcedPriceWF, TakeForcedSellingPriceWF) " _
-                                & "SELECT SetOfFieldsWF, RowID, TimePerUnit, TimeKindID, CoefficientWF, ForcedSellingCoefficientWF, ForcedSellingPricePerUnitWF, CurrencyOfForcedPriceWF, TakeForcedSellingPriceWF FROM BigLocalTable WHERE SetOfFieldsWF IS NOT NULL"
+                                & "SELECT DISTINCT SetOfFieldsWF, (SELECT MIN(B.RowID) FROM BigLocalTable AS B WHERE B.LReference = BigLocalTable.LReference), TimePerUnit, TimeKindID, CoefficientWF, ForcedSellingCoefficientWF, ForcedSellingPricePerUnitWF, CurrencyOfForcedPriceWF, TakeForcedSellingPriceWF FROM BigLocalTable WHERE SetOfFieldsWF IS NOT NULL"
             sqlcmd.ExecuteNonQuery()
 
             '------------------------------------
@@ -152,8 +154,9 @@ Module Mixing
             ' On insert la nouvelle table xtendedfield
             '------------------------------------
             sqlcmd.CommandText = "INSERT INTO XtendedFieldData (ColumnID, IDInArticles, NumericValues, TextValue, AnyDocument) " _
-                                & "SELECT ColumnID, RowID, NumericValues, TextValue, AnyDocument FROM BigLocalTable WHERE ColumnID IS NOT NULL"
-            ' ColumnID is NULL for articles that had no extended field row.
+                                & "SELECT DISTINCT W.ColumnID, (SELECT MIN(B.RowID) FROM BigLocalTable AS B WHERE B.LReference = W.LReference), W.NumericValues, W.TextValue, W.AnyDocument FROM BigWebTable AS W WHERE W.ColumnID IS NOT NULL"
+            ' Every web row's extended field goes to the local article of its LReference. ColumnID
+            ' is NULL for articles that had no extended field row.
             sqlcmd.ExecuteNonQuery()
 
         Catch ex As Exception
@@ -188,10 +191,15 @@ Module Mixing
         cnxSqliteDB.Open()
 
         ' SQLite refuses ATTACH inside an open transaction, so this must stay before
-        ' BeginTransaction. It is also outside the Try, so a bad path throws to the caller instead
-        ' of being returned as text.
+        ' BeginTransaction. A bad path is returned as text, the connection closed.
         sqlcmd.CommandText = "ATTACH DATABASE '" & Replace(IO.Path.GetFullPath(SourceFile), "'", "''") & "' AS 'NewDB'"
-        sqlcmd.ExecuteNonQuery()
+        Try
+            sqlcmd.ExecuteNonQuery()
+        Catch ex As Exception
+            sqlcmd.Dispose()
+            cnxSqliteDB.Dispose()
+            Return "Erreur dans la mise à jour des remises" & vbCrLf & ex.Message
+        End Try
 
         Dim TransSQLite As SQLiteTransaction = cnxSqliteDB.BeginTransaction
         sqlcmd.Transaction = TransSQLite
@@ -387,9 +395,9 @@ Module Mixing
             ' The MT join is INNER, so only articles with an MT row take part; the delete further
             ' down removes all of this manufacturer's articles, so those without one are not
             ' written back. The WF join is LEFT, so WF columns are NULL where there is no WF row.
-            ' SELECT INTO fails if ##ProvTable already exists, and a ## name is shared by every
-            ' session on the server.
-            sqlcmdtext += " INTO ##ProvTable FROM " & CompleteRemoteDBName & ".dbo.Articles AS REM_AR INNER JOIN " & CompleteRemoteDBName & ".dbo.ColumnsDataMT AS REM_MT ON REM_AR.RowID = REM_MT.IDInArticles LEFT JOIN " & CompleteRemoteDBName & ".dbo.ColumnsDataWF AS REM_WF ON REM_AR.RowID = REM_WF.IDInArticles WHERE REM_AR.Manufacturer = '" & SqlManCode & "'"
+            ' SELECT INTO fails if #ProvTable already exists. A # table belongs to this session
+            ' alone, and the merge drops its # tables before the commit.
+            sqlcmdtext += " INTO #ProvTable FROM " & CompleteRemoteDBName & ".dbo.Articles AS REM_AR INNER JOIN " & CompleteRemoteDBName & ".dbo.ColumnsDataMT AS REM_MT ON REM_AR.RowID = REM_MT.IDInArticles LEFT JOIN " & CompleteRemoteDBName & ".dbo.ColumnsDataWF AS REM_WF ON REM_AR.RowID = REM_WF.IDInArticles WHERE REM_AR.Manufacturer = '" & SqlManCode & "'"
             SqlcmdForTarifV7.CommandText = sqlcmdtext
             SqlcmdForTarifV7.ExecuteNonQuery()
 
@@ -413,7 +421,7 @@ Module Mixing
                 End If
             Next
             sqlcmdtext = sqlcmdtext.Substring(0, sqlcmdtext.Length - 2)
-            sqlcmdtext += " INTO ##LocProvTable FROM Articles AS LOC_AR INNER JOIN ColumnsDataMT AS LOC_MT ON LOC_AR.RowID = LOC_MT.IDInArticles LEFT JOIN ColumnsDataWF AS LOC_WF ON LOC_AR.RowID = LOC_WF.IDInArticles WHERE LOC_AR.Manufacturer = '" & SqlManCode & "'"
+            sqlcmdtext += " INTO #LocProvTable FROM Articles AS LOC_AR INNER JOIN ColumnsDataMT AS LOC_MT ON LOC_AR.RowID = LOC_MT.IDInArticles LEFT JOIN ColumnsDataWF AS LOC_WF ON LOC_AR.RowID = LOC_WF.IDInArticles WHERE LOC_AR.Manufacturer = '" & SqlManCode & "'"
             SqlcmdForTarifV7.CommandText = sqlcmdtext
             SqlcmdForTarifV7.ExecuteNonQuery()
 
@@ -421,11 +429,11 @@ Module Mixing
             ' On met à jour la table qui est retenue en y mettant les formats de champs
             '----------------------------------------
             Dim ColumnsNames As New Dictionary(Of String, String)
-            ' The ## tables live in tempdb, so they are looked up there. Joining on system_type_id
+            ' The # tables live in tempdb, so they are looked up there. Joining on system_type_id
             ' also matches user types built on the same base type, so each nvarchar column comes
             ' back a second time as sysname. Skipping sysname keeps each column once; otherwise
             ' Dictionary.Add throws on the duplicate key.
-            SqlcmdForTarifV7.CommandText = "SELECT c.name as cname, t.name as tname FROM tempdb.sys.columns c INNER JOIN tempdb.sys.types t ON t.system_type_id = c.system_type_id WHERE object_id = object_id('tempdb..##ProvTable')"
+            SqlcmdForTarifV7.CommandText = "SELECT c.name as cname, t.name as tname FROM tempdb.sys.columns c INNER JOIN tempdb.sys.types t ON t.system_type_id = c.system_type_id WHERE object_id = object_id('tempdb..#ProvTable')"
             SqlReaderForTarifV7 = SqlcmdForTarifV7.ExecuteReader
             While SqlReaderForTarifV7.Read
                 If SqlReaderForTarifV7.Item("cname").ToString.Trim.ToUpper <> "ROWID" And SqlReaderForTarifV7.Item("cname").ToString.Trim.ToUpper <> "IDINARTICLES" And SqlReaderForTarifV7.Item("tname") <> "sysname" Then
@@ -441,14 +449,14 @@ Module Mixing
                         ' NULLs become 0 or '' in both tables. From here on, an empty
                         ' SetOfFieldsMT or SetOfFieldsWF marks an article without that row, and
                         ' the write-back filters rely on this.
-                        SqlcmdForTarifV7.CommandText = "UPDATE ##ProvTable SET " & col & " = 0 WHERE " & col & " IS NULL"
+                        SqlcmdForTarifV7.CommandText = "UPDATE #ProvTable SET " & col & " = 0 WHERE " & col & " IS NULL"
                         SqlcmdForTarifV7.ExecuteNonQuery()
-                        SqlcmdForTarifV7.CommandText = "UPDATE ##LocProvTable SET " & col & " = 0 WHERE " & col & " IS NULL"
+                        SqlcmdForTarifV7.CommandText = "UPDATE #LocProvTable SET " & col & " = 0 WHERE " & col & " IS NULL"
                         SqlcmdForTarifV7.ExecuteNonQuery()
                     Case "nvarchar", "varchar"
-                        SqlcmdForTarifV7.CommandText = "UPDATE ##ProvTable SET " & col & " = '' WHERE " & col & " IS NULL"
+                        SqlcmdForTarifV7.CommandText = "UPDATE #ProvTable SET " & col & " = '' WHERE " & col & " IS NULL"
                         SqlcmdForTarifV7.ExecuteNonQuery()
-                        SqlcmdForTarifV7.CommandText = "UPDATE ##LocProvTable SET " & col & " = '' WHERE " & col & " IS NULL"
+                        SqlcmdForTarifV7.CommandText = "UPDATE #LocProvTable SET " & col & " = '' WHERE " & col & " IS NULL"
                         SqlcmdForTarifV7.ExecuteNonQuery()
                     Case "varbinary"
                     Case Else
@@ -461,7 +469,7 @@ Module Mixing
             '------------------------------------------------------
             ' On efface dans la table locale les articles qui ne sont plus dans la remote
             '---------------------------------------------------------
-            SqlcmdForTarifV7.CommandText = "DELETE FROM ##LocProvTable WHERE Reference NOT IN (SELECT Reference FROM ##ProvTable)"
+            SqlcmdForTarifV7.CommandText = "DELETE FROM #LocProvTable WHERE Reference NOT IN (SELECT Reference FROM #ProvTable)"
             ' NOT IN is never true when the subquery yields a NULL. The replacement above has
             ' already removed NULLs from text and numeric columns.
             SqlcmdForTarifV7.ExecuteNonQuery()
@@ -470,38 +478,38 @@ Module Mixing
             '-- On met a jour les enregistrements de la base locale avec ceux de la remote
             '------------------------------------------------
             Dim sqlcmdupdateloc As String = Nothing
-            sqlcmdupdateloc = "UPDATE ##LocProvTable SET "
+            sqlcmdupdateloc = "UPDATE #LocProvTable SET "
             For i = 0 To ArticlesFieldNames.Count - 1
                 ' Names are compared ignoring case under the current culture. Keeping SetOfFields
                 ' keeps both SetOfFieldsMT and SetOfFieldsWF.
                 If KeepColumnsNames.Contains(ArticlesFieldNames(i), StringComparer.CurrentCultureIgnoreCase) = False Then
-                    sqlcmdupdateloc += "##LocProvTable." & ArticlesFieldNames(i) & " = REM_AR." & ArticlesFieldNames(i) & ", "
+                    sqlcmdupdateloc += "#LocProvTable." & ArticlesFieldNames(i) & " = REM_AR." & ArticlesFieldNames(i) & ", "
                 End If
             Next
             For i = 0 To ColumnsMTFieldNames.Count - 1
                 If KeepColumnsNames.Contains(ColumnsMTFieldNames(i), StringComparer.CurrentCultureIgnoreCase) = False Then
                     If ColumnsMTFieldNames(i).ToUpper = "SETOFFIELDS" Then
-                        sqlcmdupdateloc += "##LocProvTable.SetOfFieldsMT = REM_AR.SetOfFieldsMT, "
+                        sqlcmdupdateloc += "#LocProvTable.SetOfFieldsMT = REM_AR.SetOfFieldsMT, "
                     Else
-                        sqlcmdupdateloc += "##LocProvTable." & ColumnsMTFieldNames(i) & " = REM_AR." & ColumnsMTFieldNames(i) & ", "
+                        sqlcmdupdateloc += "#LocProvTable." & ColumnsMTFieldNames(i) & " = REM_AR." & ColumnsMTFieldNames(i) & ", "
                     End If
                 End If
             Next
             For i = 0 To ColumnsWFFieldNames.Count - 1
                 If KeepColumnsNames.Contains(ColumnsWFFieldNames(i), StringComparer.CurrentCultureIgnoreCase) = False Then
                     If ColumnsWFFieldNames(i).ToUpper = "SETOFFIELDS" Then
-                        sqlcmdupdateloc += "##LocProvTable.SetOfFieldsWF = REM_AR.SetOfFieldsWF, "
+                        sqlcmdupdateloc += "#LocProvTable.SetOfFieldsWF = REM_AR.SetOfFieldsWF, "
                     Else
-                        sqlcmdupdateloc += "##LocProvTable." & ColumnsWFFieldNames(i) & " = REM_AR." & ColumnsWFFieldNames(i) & ", "
+                        sqlcmdupdateloc += "#LocProvTable." & ColumnsWFFieldNames(i) & " = REM_AR." & ColumnsWFFieldNames(i) & ", "
                     End If
                 End If
             Next
             ' If every column were kept, nothing would stand between SET and FROM, so at least one
             ' column must be left updatable.
             sqlcmdupdateloc = sqlcmdupdateloc.Substring(0, sqlcmdupdateloc.Length - 2)
-            ' When several ##ProvTable rows share a Reference, SQL Server applies one of them, and
+            ' When several #ProvTable rows share a Reference, SQL Server applies one of them, and
             ' which one is not defined.
-            sqlcmdupdateloc += " FROM ##ProvTable AS REM_AR INNER JOIN ##LocProvTable AS LOC_AR ON REM_AR.Reference = LOC_AR.Reference"
+            sqlcmdupdateloc += " FROM #ProvTable AS REM_AR INNER JOIN #LocProvTable AS LOC_AR ON REM_AR.Reference = LOC_AR.Reference"
             SqlcmdForTarifV7.CommandText = sqlcmdupdateloc
             SqlcmdForTarifV7.ExecuteNonQuery()
 
@@ -509,7 +517,7 @@ Module Mixing
             '-- On insere les articles manquants dans l'article
             '-------------------------------------
             Dim SqlCmdInsertIntoLoc As String = Nothing
-            SqlCmdInsertIntoLoc = "INSERT INTO ##LocProvTable ("
+            SqlCmdInsertIntoLoc = "INSERT INTO #LocProvTable ("
             For i = 0 To ArticlesFieldNames.Count - 1
                 SqlCmdInsertIntoLoc += ArticlesFieldNames(i) & ", "
             Next
@@ -549,17 +557,17 @@ Module Mixing
             SqlCmdInsertIntoLoc = SqlCmdInsertIntoLoc.Substring(0, SqlCmdInsertIntoLoc.Length - 2)
             ' Adds remote articles whose Reference has no local counterpart, with every column
             ' taken from the remote side, kept columns included.
-            SqlCmdInsertIntoLoc += " FROM ##ProvTable AS REM_AR WHERE REM_AR.Reference Not IN (SELECT Reference FROM ##LocProvTable) "
+            SqlCmdInsertIntoLoc += " FROM #ProvTable AS REM_AR WHERE REM_AR.Reference Not IN (SELECT Reference FROM #LocProvTable) "
             SqlcmdForTarifV7.CommandText = SqlCmdInsertIntoLoc
             SqlcmdForTarifV7.ExecuteNonQuery()
 
             '-----------------------------------------
             ' On efface l'ancienne table articles
             '-----------------------------------------------
-            SqlcmdForTarifV7.CommandText = "SELECT RowID INTO ##ToDelete FROM Articles WHERE Manufacturer = '" & SqlManCode & "'"
+            SqlcmdForTarifV7.CommandText = "SELECT RowID INTO #ToDelete FROM Articles WHERE Manufacturer = '" & SqlManCode & "'"
             SqlcmdForTarifV7.ExecuteNonQuery()
             '' On efface par valeur
-            SqlcmdForTarifV7.CommandText = "DELETE FROM Articles WHERE RowID IN (SELECT RowID FROM ##ToDelete); DELETE FROM ColumnsDataMT WHERE IDInArticles IN (SELECT RowID FROM ##ToDelete); DELETE FROM ColumnsDataWF WHERE IDInArticles IN (SELECT RowID FROM ##ToDelete)"
+            SqlcmdForTarifV7.CommandText = "DELETE FROM Articles WHERE RowID IN (SELECT RowID FROM #ToDelete); DELETE FROM ColumnsDataMT WHERE IDInArticles IN (SELECT RowID FROM #ToDelete); DELETE FROM ColumnsDataWF WHERE IDInArticles IN (SELECT RowID FROM #ToDelete)"
             SqlcmdForTarifV7.ExecuteNonQuery()
 
             SqlcmdForTarifV7.CommandText = "SELECT MAX(RowID) FROM Articles"
@@ -575,7 +583,7 @@ Module Mixing
             End Try
             ' Adding an identity column numbers the existing rows upward from RowIDStart; the
             ' order in which rows receive their numbers is not defined.
-            SqlcmdForTarifV7.CommandText = "ALTER TABLE ##LocProvTable Add RowID bigint identity(" & RowIDStart & ", 1)"
+            SqlcmdForTarifV7.CommandText = "ALTER TABLE #LocProvTable Add RowID bigint identity(" & RowIDStart & ", 1)"
             SqlcmdForTarifV7.ExecuteNonQuery()
 
             '-------------------------------------
@@ -596,7 +604,7 @@ Module Mixing
                 SqlCmdInsertIntoLoc += ArticlesFieldNames(i) & ", "
             Next
             SqlCmdInsertIntoLoc = SqlCmdInsertIntoLoc.Substring(0, SqlCmdInsertIntoLoc.Length - 2)
-            SqlCmdInsertIntoLoc += " FROM ##LocProvTable"
+            SqlCmdInsertIntoLoc += " FROM #LocProvTable"
             SqlcmdForTarifV7.CommandText = SqlCmdInsertIntoLoc
             SqlcmdForTarifV7.ExecuteNonQuery()
 
@@ -623,7 +631,7 @@ Module Mixing
             ' IDInArticles takes the new RowID, so each MT row stays linked to its article. The
             ' filter skips the '' placeholder; if SetOfFields is numeric, SQL Server turns '' into
             ' 0, so the 0 placeholder is skipped as well.
-            SqlCmdInsertIntoLoc += " FROM ##LocProvTable WHERE SetOfFieldsMT <> ''"
+            SqlCmdInsertIntoLoc += " FROM #LocProvTable WHERE SetOfFieldsMT <> ''"
             SqlcmdForTarifV7.CommandText = SqlCmdInsertIntoLoc
             SqlcmdForTarifV7.ExecuteNonQuery()
 
@@ -641,7 +649,7 @@ Module Mixing
                 End If
             Next
             SqlCmdInsertIntoLoc = SqlCmdInsertIntoLoc.Substring(0, SqlCmdInsertIntoLoc.Length - 2)
-            SqlCmdInsertIntoLoc += " FROM ##LocProvTable WHERE SetOFFieldsWF <> ''"
+            SqlCmdInsertIntoLoc += " FROM #LocProvTable WHERE SetOFFieldsWF <> ''"
             SqlcmdForTarifV7.CommandText = SqlCmdInsertIntoLoc
             SqlcmdForTarifV7.ExecuteNonQuery()
 
@@ -671,29 +679,29 @@ Module Mixing
             '------------
             ' on recupere les tables de remises
             '----------------
-            SqlcmdForTarifV7.CommandText = "SELECT * INTO ##RemRebates FROM  " & CompleteRemoteDBName & ".[dbo].Rebates WHERE ManufacturerCode = '" & SqlManCode & "'"
+            SqlcmdForTarifV7.CommandText = "SELECT * INTO #RemRebates FROM  " & CompleteRemoteDBName & ".[dbo].Rebates WHERE ManufacturerCode = '" & SqlManCode & "'"
             SqlcmdForTarifV7.ExecuteNonQuery()
-            SqlcmdForTarifV7.CommandText = "SELECT * INTO ##LocRebates FROM Rebates WHERE ManufacturerCode = '" & SqlManCode & "'"
+            SqlcmdForTarifV7.CommandText = "SELECT * INTO #LocRebates FROM Rebates WHERE ManufacturerCode = '" & SqlManCode & "'"
             SqlcmdForTarifV7.ExecuteNonQuery()
 
             '----------------------
             ' On efface les rebates locales qui ne sont pas dans les rebates distantes
             '-----------------------------------
-            SqlcmdForTarifV7.CommandText = "DELETE FROM ##LocRebates WHERE RebateCode NOT IN (SELECT RebateCode FROM ##RemRebates)"
+            SqlcmdForTarifV7.CommandText = "DELETE FROM #LocRebates WHERE RebateCode NOT IN (SELECT RebateCode FROM #RemRebates)"
             SqlcmdForTarifV7.ExecuteNonQuery()
 
             '-----------------------------------
             ' on insert les nouveaux rebates
             '-------------------------------------------
-            SqlcmdForTarifV7.CommandText = "INSERT INTO ##LocRebates (Version, Date, ManufacturerCode, SupplierCode, RebateCode, Rebate, DerogationRebate, UseDerogation, RebateLabel, RebateComment) " _
-                                & "SELECT Version, Date, ManufacturerCode, SupplierCode, RebateCode, Rebate, DerogationRebate, UseDerogation, RebateLabel, RebateComment FROM ##RemRebates " _
-                                & "WHERE ##RemRebates.RebateCode NOT IN (SELECT RebateCode FROM ##LocRebates)"
+            SqlcmdForTarifV7.CommandText = "INSERT INTO #LocRebates (Version, Date, ManufacturerCode, SupplierCode, RebateCode, Rebate, DerogationRebate, UseDerogation, RebateLabel, RebateComment) " _
+                                & "SELECT Version, Date, ManufacturerCode, SupplierCode, RebateCode, Rebate, DerogationRebate, UseDerogation, RebateLabel, RebateComment FROM #RemRebates " _
+                                & "WHERE #RemRebates.RebateCode NOT IN (SELECT RebateCode FROM #LocRebates)"
             SqlcmdForTarifV7.ExecuteNonQuery()
 
             '-------------------------
             ' on modifie dans les nouveaux rebates la date et la version du header
             '---------------------------------
-            SqlcmdForTarifV7.CommandText = "UPDATE ##LocRebates SET Version = " & IntegerVersionOfRebates & ", Date = " & DoubleDateOfRebates
+            SqlcmdForTarifV7.CommandText = "UPDATE #LocRebates SET Version = " & IntegerVersionOfRebates & ", Date = " & DoubleDateOfRebates.ToString.Replace(",", ".")
             ' Every merged row, kept or new, takes the header's date and version.
             SqlcmdForTarifV7.ExecuteNonQuery()
 
@@ -707,11 +715,11 @@ Module Mixing
             ' On copie les nouveaux rebates dans la rebates
             '----------------------------
             SqlcmdForTarifV7.CommandText = "INSERT INTO Rebates (Version, Date, ManufacturerCode, SupplierCode, RebateCode, Rebate, DerogationRebate, UseDerogation, RebateLabel, RebateComment) " _
-                                & "SELECT Version, Date, ManufacturerCode, SupplierCode, RebateCode, Rebate, DerogationRebate, UseDerogation, RebateLabel, RebateComment FROM ##LocRebates"
+                                & "SELECT Version, Date, ManufacturerCode, SupplierCode, RebateCode, Rebate, DerogationRebate, UseDerogation, RebateLabel, RebateComment FROM #LocRebates"
             SqlcmdForTarifV7.ExecuteNonQuery()
 
             'On met a jour le treeview et qd_databases
-            MsgBox(CompleteRemoteDBName)
+            Debug.Print(CompleteRemoteDBName)
             ' Pairs the local and remote entries for this manufacturer by name; HasRows is true
             ' only when both sides have one.
             SqlcmdForTarifV7.CommandText = "SELECT Old_TR.TreeID AS OldTreeID, New_TR.TreeID AS NewTreeID, New_TR.db_date FROM " & CompleteRemoteDBName & ".dbo.QDVPublishedDatabases AS New_TR INNER JOIN QDVPublishedDatabases AS Old_TR ON Old_TR.name = New_TR.name WHERE New_TR.name='" & SqlManCode & "'"
@@ -734,7 +742,7 @@ Module Mixing
                 ' ToOADate counts days from a day zero two days before the day zero used when SQL
                 ' Server casts a float to DATETIME, so 2 is subtracted to keep the same moment.
                 ' For example, OADate 2.0 and SQL float 0.0 are the same midnight.
-                SqlcmdForTarifV7.CommandText = "UPDATE QDVPublishedDatabases SET db_Date = CAST(" & TreeDateOAdouble - 2 & " AS DATETIME) WHERE name = '" & SqlManCode & "'"
+                SqlcmdForTarifV7.CommandText = "UPDATE QDVPublishedDatabases SET db_Date = CAST(" & (TreeDateOAdouble - 2).ToString.Replace(",", ".") & " AS DATETIME) WHERE name = '" & SqlManCode & "'"
                 SqlcmdForTarifV7.ExecuteNonQuery()
             Else 'Cela signifie qu'il n'y a pas de ligne local avec ce manufacturercode
                 ' This branch is also reached when only the remote entry is missing; the inserts
@@ -755,6 +763,8 @@ Module Mixing
                 SqlcmdForTarifV7.ExecuteNonQuery()
             End If
 
+            SqlcmdForTarifV7.CommandText = "DROP TABLE #ProvTable; DROP TABLE #LocProvTable; DROP TABLE #ToDelete; DROP TABLE #RemRebates; DROP TABLE #LocRebates"
+            SqlcmdForTarifV7.ExecuteNonQuery()
             SqlTransactionTarifID.Commit()
 
         Catch ex As Exception

@@ -38,6 +38,13 @@ Public Class WinIDCommonSettings
 	Public Property DestinationWFHeader As String
 	Public Property ApplyWFCorrespondance As Boolean
 
+	''' <summary>
+	''' Login of the linked server SOURCE_TARIF, read from the settings file; these defaults apply
+	''' until it holds others.
+	''' </summary>
+	Public Property RemoteTarif_DB_User As String = "sa"
+	Public Property RemoteTarif_DB_Pass As String = "<password>"
+
 	Public Property QDV7Folder As String
 		Get
 			Return strQDV7Folder

@@ -110,6 +110,15 @@ Public Class ConfiguratorJobs
         Assert.That(Scalar(temps, "SELECT group_concat(Reference) FROM Articles"), [Is].EqualTo("T1,T2"))
         Assert.That(Scalar(temps, "SELECT w.CoefficientWF FROM Articles AS a JOIN ColumnsDataWF AS w ON w.IDInArticles = a.RowID WHERE a.Reference = 'T1'"), [Is].EqualTo(2.5))
         Assert.That(Scalar(sql, "SELECT group_concat(Reference || ':' || CoefficientWF, ' ') FROM BaseTemps"), [Is].EqualTo("T1:2.5 T2:1.0"))
+
+        ' A download whose time base is no longer on the site: the user's base stays.
+        File.Delete(Path.Combine(Harness.Site, "tarif.pricing.example", "ElecIDV7", "Base temps.htm"))
+        Using d As New Dialogs("OK")
+            Click(f, "btnDownload")
+            Assert.That(d.Seen.Single(), [Does].StartWith("Erreur de chargement de la base temps"))
+        End Using
+        Assert.That(Directory.GetFiles(Tar, "*.qdb").Select(AddressOf Path.GetFileName), [Is].EqualTo({"Base temps.qdb"}))
+        Assert.That(Scalar(temps, "SELECT group_concat(Reference) FROM Articles"), [Is].EqualTo("T1,T2"))
         DropDb("Elec11")
     End Sub
 
@@ -146,16 +155,16 @@ Public Class ConfiguratorJobs
     ''' <summary>The old equivalence file becomes Equiv_V2.xlsx: the site's layout, column D where the old choice differed.</summary>
     <Test>
     Public Sub Job19_ConvertOldEquivalences()
-        CreateEquiv(Data & "Equiv_V2.xlsx", "Abb|ABB|", "Legrand|LEG|", "Schneider|SCH|")
+        CreateEquiv(Data & "Equiv_V2.xlsx", "Abb|ABB|", "Legrand|LEG|", "Schneider|SCH|", "Hager|HAG|")
         Publish("equiv", Data & "Equiv_V2.xlsx")
-        CreateEquiv(Cfg & "Equiv_ElecIDV7.xlsx", "ABB [Abb]|ABB|ABX [Abx France]", "LEG [Legrand]|LEG|LEG [Legrand]", "SCH [Schneider]|SCH|SCX [Scx]")
+        CreateEquiv(Cfg & "Equiv_ElecIDV7.xlsx", "ABB [Abb]|ABB|ABX [Abx France]", "LEG [Legrand]|LEG|LEG [Legrand]", "SCH [Schneider]|SCH|SCX [Scx]", "HAG|HAG|HGX")
         Using d As New Dialogs("OK")
             Assert.That(StartWithSettings(), [Does].StartWith("Win ID V5"))
             Assert.That(d.Seen.Single(), [Does].StartWith("Il existe un fichier d'équivalences"))
         End Using
         Assert.That(File.Exists(Cfg & "Equiv_ElecIDV7.xlsx"), [Is].False)
-        Assert.That(Cells(Cfg & "Equiv_V2.xlsx", "C"), [Is].EqualTo({"ABB", "LEG", "SCH"}))
-        Assert.That(Cells(Cfg & "Equiv_V2.xlsx", "D"), [Is].EqualTo({"ABX", "", "SCX"}))
+        Assert.That(Cells(Cfg & "Equiv_V2.xlsx", "C"), [Is].EqualTo({"ABB", "LEG", "SCH", "HAG"}))
+        Assert.That(Cells(Cfg & "Equiv_V2.xlsx", "D"), [Is].EqualTo({"ABX", "", "SCX", "HGX"}), "codes with or without a bracket")
     End Sub
 
     ''' <summary>A start with the transfer on writes the product settings into the configurator database; existing ones stay.</summary>

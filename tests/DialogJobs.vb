@@ -39,10 +39,11 @@ Public Class DialogJobs
 
     <Test>
     Public Sub Job12_ObsoleteManufacturerFilesDeleted()
-        DeleteObsolete("KEEP")
-        Assert.That(Directory.GetFiles(Tar, "*.qdb").Select(AddressOf Path.GetFileName), [Is].EqualTo({"KEEP [2024.01.01 - 0000001].qdb"}))
+        ' The kept code begins with the obsolete one: its copy stays.
+        DeleteObsolete("OLDER")
+        Assert.That(Directory.GetFiles(Tar, "*.qdb").Select(AddressOf Path.GetFileName), [Is].EqualTo({"OLDER [2024.01.01 - 0000001].qdb"}))
         Dim list = File.ReadAllText(Tar & "BrowserFromLocal.txt")
-        Assert.That(list, [Does].StartWith("KEEP;Garde;20240101;1;").And.Not.Contain("OLD"))
+        Assert.That(list, [Does].StartWith("OLDER;Garde;20240101;1;").And.Not.Contain("OLD;"))
     End Sub
 
     ''' <summary>
@@ -79,12 +80,21 @@ Public Class DialogJobs
                 Using New FileAnswer(again)
                     Click(dlg, "btnExportExcel")
                 End Using
+                ' The rebates file renamed away: the import's save fails and is reported.
+                File.Move(Tar & "Rebates.qdbr", Data & "Rebates.qdbr")
+                Using New FileAnswer(good)
+                    Click(dlg, "btnImportExcel")
+                End Using
+                File.Delete(Tar & "Rebates.qdbr") : File.Move(Data & "Rebates.qdbr", Tar & "Rebates.qdbr")
+                d.Expect("Non")
                 Click(dlg, "btnQuit")
             End Sub)
-            Assert.That(d.Seen.Count, [Is].EqualTo(3), String.Join(vbLf, d.Seen))
+            Assert.That(d.Seen.Count, [Is].EqualTo(5), String.Join(vbLf, d.Seen))
             Assert.That(d.Seen(0), [Does].StartWith("SAUVEGARDE OK"))
             Assert.That(d.Seen(1), [Does].Contain("le test d'intégrité a détecté des erreurs"))
             Assert.That(d.Seen(2), [Does].StartWith("Import OK"))
+            Assert.That(d.Seen(3), [Does].StartWith("ERREUR DE SAUVEGARDE"))
+            Assert.That(d.Seen(4), [Does].StartWith("Voulez- vous sauvegarder ?"), "the import is still to save")
         End Using
         Assert.That(sheet, [Is].EqualTo({"ABC|Abc|R1|Remise 1|10", "||R2|Remise 2|20", "DEF|Def|R1|Remise D|5", "||||"}))
         Using wb As New XLWorkbook(export)
@@ -115,9 +125,12 @@ Public Class DialogJobs
         Using d As New Dialogs("Non", "OK", "Oui", "OK")
             InDialog(d, f, "btnDefaultLayout", Sub(dlg)
                 CallByName(Member(dlg, "rbnTarifV7Folder"), "IsChecked", CallType.Let, True)
+                ' As after a file dialog that changes the working directory.
+                Directory.SetCurrentDirectory(Tar)
                 Using New FileAnswer(a)
                     Click(dlg, "btnUpdate")
                 End Using
+                Directory.SetCurrentDirectory(Harness.BinDir)
                 counts.Add(Scalar(a, "SELECT count(*) FROM FieldNames")) : counts.Add(Scalar(b, "SELECT count(*) FROM FieldNames"))
                 Click(dlg, "btnUpdate")
                 counts.Add(Scalar(b, "SELECT count(*) FROM FieldNames"))
@@ -136,7 +149,7 @@ Public Class DialogJobs
     Public Sub Job17_EditEquivalences()
         ConfiguratorJobs.CreateEquiv(Data & "Equiv_V2.xlsx", "Schneider|SCH|", "Abb|ABB|", "Legrand|LEG|")
         Publish("equiv", Data & "Equiv_V2.xlsx")
-        ConfiguratorJobs.CreateEquiv(Cfg & "Equiv_V2.xlsx", "Abb|ABB|ABX", "Vieux|OLD|")
+        ConfiguratorJobs.CreateEquiv(Cfg & "Equiv_V2.xlsx", "Abb|ABB|ABX", "Sans code||", "Vieux|OLD|")
         Dim f = OpenMain()
         Using d As New Dialogs()
             InDialog(d, f, "btnEditEquiv", Sub(dlg)

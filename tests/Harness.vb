@@ -27,6 +27,8 @@ Public Class Harness
         ' The program's profile folder (ApplicationData) lives under XDG_CONFIG_HOME on Mono.
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Root, "profile"))
         Directory.SetCurrentDirectory(BinDir)
+        ' The program's folder (Rebates.xlsx, GenericQDV7.qdb, DocWinID.chm) is where it is built beside the tests.
+        Prog.SetMember("GeneralDeclarations", "AppFolder", BinDir)
         WebPort = FreePort() : SqlPort = FreePort()
         Servers.Add(Mono("WebSite.exe", "serve", WebPort, Site))
         Servers.Add(Mono("SqlServer.exe", SqlPort, SqlData, SqlUser, SqlPass))
@@ -218,9 +220,9 @@ Public Module Prog
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList() : f.Dispose() : Next
     End Sub
 
-    ''' <summary>Publishes the setup and runs Sub main; closes FrmMain once its title is set and returns that title.</summary>
-    Public Function StartProgram() As String
-        Publish("setup", Path.Combine(Harness.BinDir, "WebSite.exe"))
+    ''' <summary>Publishes the setup (unless told not to) and runs Sub main; closes FrmMain once its title is set and returns that title.</summary>
+    Public Function StartProgram(Optional publishSetup As Boolean = True) As String
+        If publishSetup Then Publish("setup", Path.Combine(Harness.BinDir, "WebSite.exe"))
         Dim title As String = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()

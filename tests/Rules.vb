@@ -110,6 +110,7 @@ Public Class Rules
         Assert.That(day(Jd20240315, -2), [Is].EqualTo(New Date(2024, 3, 14, 22, 0, 0)))
         Assert.That(day(2299160.5, 0), [Is].EqualTo(New Date(1582, 10, 15)), "first Gregorian day")
         Assert.That(day(2299159.5, 0), [Is].EqualTo(New Date(1582, 10, 4)), "last Julian-calendar day")
+        Assert.That(jd(New Date(1000, 1, 1), 0), [Is].EqualTo(2086307.5), "a Julian-calendar date")
         For Each d In {New Date(2023, 12, 31), New Date(2024, 2, 29), New Date(2024, 3, 1), New Date(1999, 1, 1)}
             Assert.That(day(jd(d, 0), 0), [Is].EqualTo(d), "round trip " & d.ToString("yyyy-MM-dd"))
         Next
@@ -122,18 +123,20 @@ Public Class Rules
         CreateCatalogue(local, "ACME", "Acme", Jd20230601, 2, "A1", "A2")
         Exec(local, "UPDATE Articles SET CurrencyOfForcedPrice = 'USD', TakeForcedSellingPrice = 1 WHERE RowID = 1",
              "UPDATE ColumnsDataMT SET MaterialKindID = 5, Rebate = 0.25, ForcedSellingCoefficientMT = 2 WHERE IDInArticles = 1",
-             "UPDATE ColumnsDataWF SET TimePerUnit = 9 WHERE IDInArticles = 1", "UPDATE XtendedFieldData SET TextValue = 'Local'")
+             "UPDATE ColumnsDataWF SET TimePerUnit = 9 WHERE IDInArticles = 1", "UPDATE XtendedFieldData SET TextValue = 'Local'",
+             "INSERT INTO XtendedFieldData (ColumnID, IDInArticles, TextValue) VALUES ('X2', 1, 'Local 2')")
         CreateCatalogue(web, "ACME", "Acme", Jd20240315, 123, "A3|Nouveau|7", "A1|Desc web|42")
-        Exec(web, "UPDATE ColumnsDataMT SET RebateCode = 'R2'")
+        Exec(web, "UPDATE ColumnsDataMT SET RebateCode = 'R2'", "INSERT INTO XtendedFieldData (ColumnID, IDInArticles, TextValue) VALUES ('X2', 2, 'Deux')")
         Assert.That(Invoke("Mixing", "MixArticlesForSqlite", web, local, New List(Of String)), [Is].EqualTo("OK"))
         Dim a1 = "(SELECT RowID FROM Articles WHERE Reference = 'A1')"
         Assert.That(Scalar(local, "SELECT Description || '|' || CurrencyOfForcedPrice || '|' || TakeForcedSellingPrice FROM Articles WHERE Reference = 'A1'"), [Is].EqualTo("Desc web|USD|1"))
         Assert.That(Scalar(local, "SELECT CostPerUnitMT || '|' || RebateCode || '|' || MaterialKindID || '|' || Rebate || '|' || ForcedSellingCoefficientMT FROM ColumnsDataMT WHERE IDInArticles = " & a1), [Is].EqualTo("42.0|R2|5|0.25|2.0"))
         Assert.That(Scalar(local, "SELECT TimePerUnit FROM ColumnsDataWF WHERE IDInArticles = " & a1), [Is].EqualTo(9), "workforce time is the user's")
-        Assert.That(Scalar(local, "SELECT TextValue FROM XtendedFieldData WHERE IDInArticles = " & a1), [Is].EqualTo("Texte A1"), "extended fields come from the web")
+        Assert.That(Scalar(local, "SELECT group_concat(ColumnID || '=' || TextValue) FROM (SELECT * FROM XtendedFieldData WHERE IDInArticles = " & a1 & " ORDER BY ColumnID)"), [Is].EqualTo("X1=Texte A1,X2=Deux"), "extended fields come from the web")
         Assert.That(Scalar(local, "SELECT group_concat(Reference) FROM (SELECT Reference FROM Articles ORDER BY Reference)"), [Is].EqualTo("A1,A3"))
         Assert.That(Scalar(local, "SELECT CostPerUnitMT || '|' || TimePerUnit FROM Articles a JOIN ColumnsDataMT m ON m.IDInArticles = a.RowID JOIN ColumnsDataWF w ON w.IDInArticles = a.RowID WHERE Reference = 'A3'"), [Is].EqualTo("7.0|0.5"))
         Assert.That(Scalar(local, "SELECT count(*) FROM ColumnsDataMT WHERE IDInArticles NOT IN (SELECT RowID FROM Articles)"), [Is].EqualTo(0))
+        Assert.That(Scalar(local, "SELECT count(*) || '|' || (SELECT count(*) FROM ColumnsDataWF) FROM ColumnsDataMT"), [Is].EqualTo("2|2"), "one MT and one WF row an article")
 
         ' A source without extended fields: error text, the user's copy unchanged.
         Exec(web, "DROP TABLE XtendedFieldData")

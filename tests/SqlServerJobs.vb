@@ -98,14 +98,21 @@ Public Class SqlServerJobs
     Public Sub Job09_DownloadToSqlServer()
         Dim local = LocalTarif("Tarif09", "French_CI_AS", "UPDATE ColumnsDataMT SET CoefficientMT = 1.5 WHERE IDInArticles = 1",
                                "UPDATE Rebates SET Rebate = 33 WHERE ManufacturerCode = 'ABC' AND RebateCode = 'R1'")
+        ' Dates with a fraction of a day, merged under a culture that writes a decimal comma.
+        Dim src = Db("TARIFID_SOURCE"), culture = Threading.Thread.CurrentThread.CurrentCulture
+        Exec(src, "UPDATE Rebates_Header SET Date = 45000.5 WHERE ManufacturerCode = 'ABC'", "UPDATE QDVPublishedDatabases SET db_date = '2023-03-15 12:00:00' WHERE name = 'ABC'")
         Dim f = OpenMain()
         Using d As New Dialogs("Non"), boxes As New PlainBoxes()
             ChooseProduct(f, 2)
             Click(f, "btnSelectMAJ")
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
             Click(f, "btnDownload")
-            Assert.That(d.Seen, [Is].Empty)
-            Assert.That(boxes.Seen.Count, [Is].EqualTo(1), "le MsgBox de MixArticlesForSqlServer")
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+            Exec(src, "UPDATE Rebates_Header SET Date = 45000 WHERE ManufacturerCode = 'ABC'", "UPDATE QDVPublishedDatabases SET db_date = '2023-03-15 00:00:00' WHERE name = 'ABC'")
+            Assert.That(d.Seen, [Is].Empty, String.Join(vbLf, d.Seen))
+            Assert.That(boxes.Seen, [Is].Empty, "no box stops the merge")
         End Using
+        Assert.That(Scalar(local, "SELECT Date FROM Rebates WHERE ManufacturerCode = 'ABC' AND RebateCode = 'R1'"), [Is].EqualTo(45000.5))
         Dim refs = Scalar(local, "SELECT group_concat(Reference) FROM (SELECT Reference FROM Articles WHERE Manufacturer = 'ABC' ORDER BY Reference)")
         Assert.That(refs, [Is].EqualTo("A1,A3"))
         Dim a1 = "FROM Articles AS a JOIN ColumnsDataMT AS m ON m.IDInArticles = a.RowID WHERE a.Reference = 'A1'"
@@ -178,5 +185,14 @@ Public Class SqlServerJobs
         End Using
         Assert.That(Scalar(local, "SELECT count(*) FROM FieldNames"), [Is].EqualTo(35))
         Assert.That(Scalar(local, "SELECT ShownFieldName FROM FieldNames WHERE HardColumnName = 'Description'"), [Is].EqualTo("{FR}Désignation"))
+
+        ' No tariff folder, so the SQL choice is preselected, and its database out of reach: the error is shown.
+        f.Close()
+        UseTarifDb("NoSuchTarifDb") : Ini().TarifV7Folder = Work & "absent\"
+        f = OpenMain()
+        Using d As New Dialogs("OK")
+            InDialog(d, f, "btnDefaultLayout", Sub(dlg) Click(dlg, "btnUpdate"))
+            Assert.That(d.Last(), [Does].StartWith("ERREUR").And.Contains("NoSuchTarifDb"))
+        End Using
     End Sub
 End Class

@@ -64,6 +64,13 @@ Public Class TariffFileJobs
         Assert.That(StartProgram(), [Does].StartWith("Win ID V5 - Version 5."))
         Assert.That(Ini().SqlTimeOut, [Is].EqualTo(451), "second start reads the file")
         Assert.That(File.ReadAllText(iniFile), [Does].Contain("<SqlTimeOut>451</SqlTimeOut>"), "file kept")
+
+        ' The site without its setup: the start says the version cannot be checked and goes on.
+        File.Delete(Path.Combine(Harness.Site, "www.pricing.example", "medias", "winid_Setup.exe"))
+        Using d As New Dialogs("OK")
+            Assert.That(StartProgram(False), [Does].StartWith("Win ID V5 - Version 5."))
+            Assert.That(d.Seen.Single(), [Does].StartWith("impossible de vérifier les nouvelles versions"))
+        End Using
     End Sub
 
     <Test>
@@ -75,6 +82,10 @@ Public Class TariffFileJobs
             rbn.RibbonBarElement.ApplicationButtonElement.PerformClick()
             Pump(200)
             Dim box As Control = Member(f, "txtTimeOutSqlCmd")
+            box.Focus()
+            box.Text = "12.5"
+            CType(Member(f, "txtTarifsV7"), Control).Focus()
+            Assert.That(Ini().SqlTimeOut, [Is].EqualTo(12), "a decimal number typed")
             box.Focus()
             box.Text = "456"
             Using d As New Dialogs("Oui")
@@ -172,6 +183,12 @@ Public Class TariffFileJobs
             Next
             Pump(1400)
             Assert.That(Grid(f).CurrentRow.Index, [Is].EqualTo(2))
+
+            ' Back to no product: the grid is empty, and typing in it finds nothing.
+            CType(Member(f, "lstProducts"), ComboBox).SelectedIndex = 0
+            Assert.That(Grid(f).Rows.Count, [Is].EqualTo(0))
+            Raise(inner, "OnKeyPress", New KeyPressEventArgs("p"c))
+            Pump(1400)
         Finally
             f.Close()
         End Try
@@ -288,20 +305,20 @@ Public Class TariffFileJobs
     <Test>
     Public Sub Job21_HelpOpensTheDocumentation()
         ' Mono's shell execute runs only programs (no document association): a recording program named
-        ' DocWinID.chm on PATH stands in for the help viewer and shows what the button asked the shell to open.
-        ' The shell reads "\" in a path as a character: the folder is given to it with "/".
+        ' DocWinID.chm in the program's folder stands in for the help file and shows what the button asked the shell
+        ' to open, the working directory being another folder. The shell reads "\" in a path as a character: the
+        ' folder is given to it with "/".
         Dim bin = NewFolder("bin21").Replace("\", "/"), record = bin & "opened.txt"
         File.WriteAllText(bin & "DocWinID.chm", "#!/bin/sh" & vbLf & "echo opened > '" & record & "'" & vbLf)
         Diagnostics.Process.Start("chmod", "+x """ & bin & "DocWinID.chm""").WaitForExit()
-        Dim oldPath = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", bin.TrimEnd("/"c) & ":" & oldPath)
+        SetMember("GeneralDeclarations", "AppFolder", bin.TrimEnd("/"c))
         Dim f = OpenMain()
         Try
             Dim rbn As Telerik.WinControls.UI.RadRibbonBar = Member(f, "RbnMain")
             rbn.HelpButton.PerformClick()
             Assert.That(WaitFor(Function() File.Exists(record), 5000), "nothing opened")
         Finally
-            Environment.SetEnvironmentVariable("PATH", oldPath)
+            SetMember("GeneralDeclarations", "AppFolder", Harness.BinDir)
             f.Close()
         End Try
     End Sub
