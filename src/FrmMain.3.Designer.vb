@@ -1,4 +1,0 @@
-Partial Class FrmMain
-    Inherits Telerik.WinControls.UI.RadRibbonForm
-
-End Class
