@@ -139,7 +139,7 @@ Module Main
             Dim SourceEquivRow As Int16 = 0
             For CountRowForEquiv = 5 To wsTemplate.UsedRange.RowCount + 1
                 EachTemplateCodeFab = wsTemplate.Cells("C" & CountRowForEquiv).Value
-                RowSource = wsSource.UsedRange.Find(EachTemplateCodeFab, wsSource.UsedRange, CType(1, FindLookIn), CType(0, LookAt), CType(0, SearchOrder), CType(0, SearchDirection), False)
+                RowSource = wsSource.UsedRange.Find(EachTemplateCodeFab, wsSource.UsedRange, FindLookIn.Values, LookAt.Whole, SearchOrder.ByRows, SearchDirection.Next, False)
                 If Not IsNothing(RowSource) Then
                     SourceEquivRow = RowSource.Rows.Row + 1
 
@@ -172,13 +172,12 @@ Module Main
         'Assembly: QupilexV2JM, Version=2.0.4821.13278, Culture=neutral, PublicKeyToken=null
         Dim assemblyPath As String = PathWereQDVIsInstalled & "\" & args.Name.Substring(0, args.Name.IndexOf(",")) & ".dll"
         'YAT-6644: il faut bien gérer les ressources (libéllés dans des fichiers externes ...)
-        If (True = assemblyPath.Contains(".resources")) Then
+        If assemblyPath.Contains(".resources") Then
             Return Nothing
         End If
 
         If Not File.Exists(assemblyPath) Then Return Nothing
-        Dim MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Return MyAssembly
+        Return System.Reflection.Assembly.LoadFrom(assemblyPath)
 
     End Function
 
@@ -216,49 +215,43 @@ Module Main
     Friend Function ReadQdvFoldersV7() As String
         Dim QDVKey As Microsoft.Win32.RegistryKey
         QDVKey = Microsoft.Win32.Registry.ClassesRoot
-        Dim QDVStrukture As String = Nothing
+        Dim QDVFolder As String = Nothing
         Try
             QDVKey = QDVKey.OpenSubKey("QDV7 Estimates\shell\open\command", False)
             Dim QDVCommand As String = CStr(QDVKey.GetValue(""))
             QDVKey.Close()
 
 
-            For PrintPos As Int16 = 1 To QDVCommand.Length - 1
-                If QDVCommand(PrintPos) = Chr(34) Then Exit For
-                QDVStrukture += QDVCommand(PrintPos)
+            For CharPos As Int16 = 1 To QDVCommand.Length - 1
+                If QDVCommand(CharPos) = Chr(34) Then Exit For
+                QDVFolder += QDVCommand(CharPos)
             Next
-            QDVStrukture = Path.GetDirectoryName(QDVStrukture)
+            QDVFolder = Path.GetDirectoryName(QDVFolder)
         Catch ex As Exception
             Return ex.Message
         End Try
-        Dim QDVExportDS As DataSet = New DataSet
     End Function
 
     Public Function SearchForQDV7Folder() As String
 
-
-        Dim RetCode As String
-
         Dim QDVKey As Microsoft.Win32.RegistryKey
         QDVKey = Microsoft.Win32.Registry.ClassesRoot
-        Dim QDVStrukture As String = Nothing
+        Dim QDVFolder As String = Nothing
         Try
             QDVKey = QDVKey.OpenSubKey("QDV7 Estimates\shell\open\command", False)
             Dim QDVCommand As String = CStr(QDVKey.GetValue(""))
             QDVKey.Close()
 
 
-            For PrintPos As Int16 = 1 To QDVCommand.Length - 1
-                If QDVCommand(PrintPos) = Chr(34) Then Exit For
-                QDVStrukture += QDVCommand(PrintPos)
+            For CharPos As Int16 = 1 To QDVCommand.Length - 1
+                If QDVCommand(CharPos) = Chr(34) Then Exit For
+                QDVFolder += QDVCommand(CharPos)
             Next
-            QDVStrukture = Path.GetDirectoryName(QDVStrukture)
+            QDVFolder = Path.GetDirectoryName(QDVFolder)
         Catch ex As Exception
-            RetCode = "ERROR"
-            Return RetCode
+            Return "ERROR"
         End Try
-        RetCode = QDVStrukture
-        Return RetCode
+        Return QDVFolder
 
     End Function
 
