@@ -128,7 +128,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub txtElecIDV7Pass_Leave(sender As Object, e As EventArgs) Handles txtElecIDV7DbPass.Leave
+    Private Sub txtElecIDV7DbPass_Leave(sender As Object, e As EventArgs) Handles txtElecIDV7DbPass.Leave
 
         IniElements.ElecIDV7_DB_Pass = txtElecIDV7DbPass.Text
         InitConnexionsElecID(False)

@@ -16,7 +16,7 @@ Partial Public Class FrmMain
     Private Sub DownloadTarifIDV7SQL()
 
         'Chargement d la base des tarifs 
-        Dim lfi As Description
+        Dim Catalog As Description
         Dim index As Short
 
         ProgressBar1.Minimum = 0
@@ -46,15 +46,15 @@ Partial Public Class FrmMain
         lstHeaders.Add("TimeKindID")
 
         index = 0
-        For Each lfi In ResCatalogList
-            If lfi.Tag.Contains("LOAD") Then
+        For Each Catalog In ResCatalogList
+            If Catalog.Tag.Contains("LOAD") Then
                 If index > 5 Then
                     GridView.TableElement.ScrollToRow(index - 5)
                 End If
                 GridView.Rows(index).IsSelected = True
                 ProgressBar1.Value1 += 1
-                Dim Origin As String = lfi.Code
-                ProgressBar1.Text = "CHARGEMENT DU FABRICANT " & lfi.Name
+                Dim Origin As String = Catalog.Code
+                ProgressBar1.Text = "CHARGEMENT DU FABRICANT " & Catalog.Name
                 ProgressBar1.Refresh()
                 System.Windows.Forms.Application.DoEvents()
 
@@ -71,9 +71,9 @@ Partial Public Class FrmMain
 
             End If
             'MAJ de l'affectation dans l'application
-            lfi.CatIcone = My.Resources.NothingBase
-            lfi.Selected = False
-            lfi.Tag = "NOTHING"
+            Catalog.CatIcone = My.Resources.NothingBase
+            Catalog.Selected = False
+            Catalog.Tag = "NOTHING"
             GridView.MasterTemplate.Refresh()
 Suivant:    index += 1
         Next
@@ -91,7 +91,7 @@ Suivant:    index += 1
 
         'Chargement d la base des tarifs 
         Dim cnt As Integer
-        Dim lfi As Description
+        Dim Catalog As Description
         Dim index As Short
         Dim BaseTemps As Boolean
 
@@ -112,9 +112,9 @@ Suivant:    index += 1
         End If
 
         index = 0
-        For Each lfi In ResCatalogList
+        For Each Catalog In ResCatalogList
             Try
-                If lfi.Tag.Contains("LOAD") Then
+                If Catalog.Tag.Contains("LOAD") Then
                     If index > 5 Then
                         GridView.TableElement.ScrollToRow(index - 5)
                     End If
@@ -122,61 +122,61 @@ Suivant:    index += 1
                     'DOWNLOAD
                     'D'abord on efface l'ancien fichier
                     Try
-                        If System.IO.File.Exists(IniElements.ElecIDV7Folder & lfi.Name & ".GRP") Then
-                            File.Delete(IniElements.ElecIDV7Folder & lfi.Name & ".GRP")
+                        If System.IO.File.Exists(IniElements.ElecIDV7Folder & Catalog.Name & ".GRP") Then
+                            File.Delete(IniElements.ElecIDV7Folder & Catalog.Name & ".GRP")
                         End If
                     Catch ex As Exception
                         RadMessageBox.Show("ERREUR SUR LE FICHIER")
                     End Try
-                    ProgressBar1.Text = "CHARGEMENT DE " & lfi.Name
+                    ProgressBar1.Text = "CHARGEMENT DE " & Catalog.Name
                     ProgressBar1.Refresh()
                     ProgressBar1.Value1 += 1
                     ProgressBar1.Value2 = 0
-                    For cnt = 1 To lfi.NumberOfChunks
-                        ProgressBar2.Maximum = lfi.NumberOfChunks
+                    For cnt = 1 To Catalog.NumberOfChunks
+                        ProgressBar2.Maximum = Catalog.NumberOfChunks
                         ProgressBar2.Value1 = cnt
-                        ProgressBar2.Text = "Chargement partie " & CStr(cnt) & "/" & CStr(lfi.NumberOfChunks)
+                        ProgressBar2.Text = "Chargement partie " & CStr(cnt) & "/" & CStr(Catalog.NumberOfChunks)
                         ProgressBar2.Refresh()
                         System.Windows.Forms.Application.DoEvents()
-                        ResultFromFunction = DownloadFile(IniElements.WebAdressForElecID & lfi.Code & "_" & CStr(cnt) & ".htm", IniElements.ElecIDV7Folder & lfi.Code & "_" & CStr(cnt) & ".zip", False, False)
+                        ResultFromFunction = DownloadFile(IniElements.WebAdressForElecID & Catalog.Code & "_" & CStr(cnt) & ".htm", IniElements.ElecIDV7Folder & Catalog.Code & "_" & CStr(cnt) & ".zip", False, False)
                         If ResultFromFunction <> "OK" Then
                             If RadMessageBox.Show("ERREUR DE CHARGEMENT" & vbCrLf & "Voulez-vous continuer ?", "ERROR", MessageBoxButtons.YesNo, RadMessageIcon.Error, ResultFromFunction) = Windows.Forms.DialogResult.Yes Then
                                 GoTo Suivant
                             Else
-                                GoTo Suivant2
+                                GoTo EndOfDownload
                             End If
                         End If
                     Next
-                    ResultFromFunction = Reassemble(IniElements.ElecIDV7Folder & lfi.Code & ".zip", lfi.NumberOfChunks, lfi.ChunkSize, lfi.LastChunkSize)
+                    ResultFromFunction = Reassemble(IniElements.ElecIDV7Folder & Catalog.Code & ".zip", Catalog.NumberOfChunks, Catalog.ChunkSize, Catalog.LastChunkSize)
                     If ResultFromFunction <> "OK" Then
                         If RadMessageBox.Show("ERREUR DE REASSEMBLAGE DES FICHERS" & vbCrLf & "Voulez-vous continuer ?", "ERROR", MessageBoxButtons.YesNo, RadMessageIcon.Error, ResultFromFunction) = Windows.Forms.DialogResult.Yes Then
                             GoTo Suivant
                         Else
-                            GoTo Suivant2
+                            GoTo EndOfDownload
                         End If
                     End If
 
                     'Unzip on archive
-                    ResultFromFunction = Functions.UnzipFile(IniElements.ElecIDV7Folder & lfi.Code & ".zip", IniElements.ElecIDV7Folder)
+                    ResultFromFunction = Functions.UnzipFile(IniElements.ElecIDV7Folder & Catalog.Code & ".zip", IniElements.ElecIDV7Folder)
                     If ResultFromFunction <> "OK" Then
                         If RadMessageBox.Show("ERREUR DE DECOMPRESSION" & vbCrLf & "Voulez-vous continuer ?", "ERREUR", MessageBoxButtons.YesNo, RadMessageIcon.Error, ResultFromFunction) = Windows.Forms.DialogResult.Yes Then
                             GoTo Suivant
                         Else
-                            GoTo Suivant2
+                            GoTo EndOfDownload
                         End If
                     End If
 
                     'Renommage du fichier
-                    My.Computer.FileSystem.RenameFile(IniElements.ElecIDV7Folder & lfi.Code & ".GRP", lfi.Name & ".GRP")
-                    If System.IO.File.Exists(IniElements.ElecIDV7Folder & lfi.Code & ".zip") Then
-                        File.Delete(IniElements.ElecIDV7Folder & lfi.Code & ".zip")
+                    My.Computer.FileSystem.RenameFile(IniElements.ElecIDV7Folder & Catalog.Code & ".GRP", Catalog.Name & ".GRP")
+                    If System.IO.File.Exists(IniElements.ElecIDV7Folder & Catalog.Code & ".zip") Then
+                        File.Delete(IniElements.ElecIDV7Folder & Catalog.Code & ".zip")
                     End If
 
                     If System.IO.File.Exists(IniElements.ElecIDV7Folder & "Equiv_V2.xlsx") Then
-                        ProgressBar1.Text = "TRAITEMENT DES EQUIVALENCES POUR " & lfi.Name
+                        ProgressBar1.Text = "TRAITEMENT DES EQUIVALENCES POUR " & Catalog.Name
                         ProgressBar1.Refresh()
                         System.Windows.Forms.Application.DoEvents()
-                        ResultFromFunction = Functions.ApplyEquiv_V7(IniElements.ElecIDV7Folder & lfi.Name & ".GRP")
+                        ResultFromFunction = Functions.ApplyEquiv_V7(IniElements.ElecIDV7Folder & Catalog.Name & ".GRP")
                         If ResultFromFunction <> "OK" Then
                             RadMessageBox.Show("ERREUR EQUIVALENCES ", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Error, ResultFromFunction)
                             GoTo Suivant
@@ -191,37 +191,37 @@ Suivant:    index += 1
                     'Le transfert SQL SERVER
                     'V7
                     If IniElements.TransferElecIDV7 = True Then
-                        ProgressBar1.Text = "TRANSFERT SQL SERVER DE " & lfi.Name
+                        ProgressBar1.Text = "TRANSFERT SQL SERVER DE " & Catalog.Name
                         ProgressBar1.Refresh()
-                        ResultFromFunction = TransfertElecIDV7(lfi.Name, lfi.Code)
+                        ResultFromFunction = TransfertElecIDV7(Catalog.Name, Catalog.Code)
                         If ResultFromFunction <> "OK" Then
                             If RadMessageBox.Show("ERREUR DE TRANSFERT", "WIN ID", MessageBoxButtons.YesNo, RadMessageIcon.Error, ResultFromFunction) = Windows.Forms.DialogResult.Yes Then
                                 GoTo Suivant
                             Else
-                                GoTo Suivant2
+                                GoTo EndOfDownload
                             End If
                         End If
                     End If
 
                     'Updating List
-                    Dim indexOfItem As Short = LocCatalogList.FindIndex(Function(x) x.Code = lfi.Code)
+                    Dim indexOfItem As Short = LocCatalogList.FindIndex(Function(x) x.Code = Catalog.Code)
                     If indexOfItem = -1 Then
-                        LocCatalogList.Add(lfi)
+                        LocCatalogList.Add(Catalog)
                     Else
-                        LocCatalogList(indexOfItem).Version = lfi.Version
+                        LocCatalogList(indexOfItem).Version = Catalog.Version
                     End If
                     LocCatalogList = LocCatalogList.OrderBy(Function(x) x.Code).ToList
 
                     Functions.WriteBrowser(IniElements.ElecIDV7Folder & "BrowserFromLocal.txt", LocCatalogList)
                     'MAJ de l'affectation dans l'application
-                    lfi.CatIcone = My.Resources.NothingBase
-                    lfi.Selected = False
-                    lfi.Tag = "NOTHING"
+                    Catalog.CatIcone = My.Resources.NothingBase
+                    Catalog.Selected = False
+                    Catalog.Tag = "NOTHING"
                     GridView.MasterTemplate.Refresh()
                 End If
             Catch ex As Exception
                 RadMessageBox.Show("UNE ERREUR INNATENDUE C'EST PRODUITE." & vbCrLf & "Voir les détails", "ERREUR", MessageBoxButtons.OK, RadMessageIcon.Error, ex.Message & vbCrLf & "Recommencez l'opération. si l'erreur se reproduit :" & SupportMessage)
-                GoTo Suivant2
+                GoTo EndOfDownload
             End Try
 
 Suivant:    index += 1
@@ -248,7 +248,7 @@ Suivant:    index += 1
         ResultFromDownload = DownloadFile(IniElements.WebAdressForElecID & "Base temps.htm", IniElements.TarifV7Folder & "Base temps.qdb", False, True)
         If ResultFromDownload <> "OK" Then
             RadMessageBox.Show("Erreur de chargement de la base temps : " & ResultFromDownload, "Erreur")
-            GoTo Suivant2
+            GoTo EndOfDownload
         Else
             If System.IO.File.Exists(IniElements.TarifV7Folder & "Base temps.zip") Then
                 File.Delete(IniElements.TarifV7Folder & "Base temps.zip")
@@ -270,7 +270,7 @@ Suivant:    index += 1
                     ResultFromFunction = MixArticlesForSqlite(IniElements.TarifV7Folder & "Base temps.qdb", IniElements.TarifV7Folder & "Base Temps_Old.qdb", Header)
                     If ResultFromFunction <> "OK" Then
                         RadMessageBox.Show("ERREUR DE MIXAGE DE LA BASE TEMPS", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Error, ResultFromFunction)
-                        GoTo Suivant2
+                        GoTo EndOfDownload
                     End If
                 End If
 
@@ -288,12 +288,12 @@ Suivant:    index += 1
                 ResultFromFunction = Functions.TransfertBaseTemps()
                 If ResultFromFunction <> "OK" Then
                     RadMessageBox.Show("ERREUR DE TRANSFERT", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Error, ResultFromFunction)
-                    GoTo Suivant2
+                    GoTo EndOfDownload
                 End If
 
             End If
         End If
-Suivant2:
+EndOfDownload:
         ' A failed download or mix of the time base puts the user's base back.
         If System.IO.File.Exists(IniElements.TarifV7Folder & "Base Temps_Old.qdb") Then
             File.Copy(IniElements.TarifV7Folder & "Base Temps_Old.qdb", IniElements.TarifV7Folder & "Base temps.qdb", True)

@@ -359,7 +359,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub Griview_CellClick(ByVal sender As Object, ByVal e As Telerik.WinControls.UI.GridViewCellEventArgs) Handles _
+    Private Sub GridView_CellClick(ByVal sender As Object, ByVal e As Telerik.WinControls.UI.GridViewCellEventArgs) Handles _
         GridView.CellDoubleClick, GridView.CellClick
         Dim SelectedCode As String
         Dim SelectedCodeIndex As Int16
@@ -371,7 +371,6 @@ Partial Public Class FrmMain
             ' The code must exist in ResCatalogList. If it is absent, FindIndex returns -1 and
             ' Item(-1) throws. When codes repeat, the first match is used.
             SelectedCodeIndex = ResCatalogList.FindIndex(Function(x) x.Code = SelectedCode)
-            ProductCatalog = New Description
             ProductCatalog = ResCatalogList.Item(SelectedCodeIndex)
 
             ' The tag is set to the opposite of the Checked value read here. This handler runs for

@@ -17,7 +17,7 @@ Partial Public Class FrmMain
     Public Function FillCatListForSql(database As String, ListToFill As List(Of Description)) As String
         GridView.Rows.Clear()
         ListToFill.Clear()
-        Dim MyDescription As New Description
+        Dim MyDescription As Description
         ' Doubling "]" stops a database name that contains "]" from closing the bracketed
         ' identifier early; a name given already bracketed (the linked server's) stays as it is.
         Dim safeDatabase As String = If(database.StartsWith("["), database, "[" & Replace(database, "]", "]]") & "]")

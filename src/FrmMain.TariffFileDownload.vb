@@ -148,10 +148,10 @@ Partial Public Class FrmMain
 
                     ' Reads the rebate date and version of the freshly unpacked catalogue into the
                     ' shared GeneralDeclarations values.
-                    Dim TmpSQLite As New SqliteConnection
+                    Dim TmpSQLite As New SQLiteConnection
                     If TmpSQLite.State = ConnectionState.Open Then TmpSQLite.Close()
                     TmpSQLite.ConnectionString = "datasource=" & IniElements.TarifV7Folder & NameQdb
-                    Dim TmpSqliteCmd As New SqliteCommand("", TmpSQLite)
+                    Dim TmpSqliteCmd As New SQLiteCommand("", TmpSQLite)
                     Try
                         TmpSQLite.Open()
                         TmpSqliteCmd.CommandText = "SELECT VariableValue FROM SettingsTable WHERE VariableName = '#REBATESDATE#'"
@@ -198,8 +198,8 @@ Partial Public Class FrmMain
                     ' The date and version must be read from the downloaded file here, before the
                     ' next step overwrites Code.qdb with the earlier copy. If this block fails,
                     ' both stay 0.
-                    SqliteCnx = New SqliteConnection("Data Source=" & IniElements.TarifV7Folder & NameQdb)
-                    sqliteCmd = New SqliteCommand("", SqliteCnx)
+                    SqliteCnx = New SQLiteConnection("Data Source=" & IniElements.TarifV7Folder & NameQdb)
+                    sqliteCmd = New SQLiteCommand("", SqliteCnx)
                     Dim DateOfRebates As Double = 0
                     Dim VersionOfRebates As Long
                     Dim IsGaltenex As Boolean = False
@@ -221,8 +221,8 @@ Partial Public Class FrmMain
                     ' From here on Code.qdb holds the earlier copy. The next block writes the new
                     ' date and version into it.
                     If Not IsNothing(CurrentFile) Then File.Copy(CurrentFile, IniElements.TarifV7Folder & NameQdb, True)
-                    SqliteCnx = New SqliteConnection("Data Source=" & IniElements.TarifV7Folder & NameQdb)
-                    sqliteCmd = New SqliteCommand("", SqliteCnx)
+                    SqliteCnx = New SQLiteConnection("Data Source=" & IniElements.TarifV7Folder & NameQdb)
+                    sqliteCmd = New SQLiteCommand("", SqliteCnx)
                     Try
                         SqliteCnx.Open()
                         ' Double.ToString follows the current culture, which may use a comma, but
@@ -266,67 +266,63 @@ Partial Public Class FrmMain
                     'MODIFICATION CONNEXION INTERNET GALTENEX V7 (02/02/2023)
                     'Modification connexion internet GALTENEX UNIQUEMENT
                     If IsGaltenex Then
-                        Dim TmpSqliteCmd2 As New SqliteCommand("", SqliteCnx)
+                        Dim SettingsCmd As New SQLiteCommand("", SqliteCnx)
                         Try
                             SqliteCnx.ConnectionString = "Data Source=" & IniElements.TarifV7Folder & NewFileName
                             SqliteCnx.Open()
-                            TmpSqliteCmd2.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#BASEKIND#'"
-                            If IsNothing(TmpSqliteCmd2.ExecuteScalar) Then
-                                TmpSqliteCmd2.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#BASEKIND#', 'PUBLIC')"
-                                TmpSqliteCmd2.ExecuteNonQuery()
+                            SettingsCmd.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#BASEKIND#'"
+                            If IsNothing(SettingsCmd.ExecuteScalar) Then
+                                SettingsCmd.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#BASEKIND#', 'PUBLIC')"
+                                SettingsCmd.ExecuteNonQuery()
                             End If
-                            TmpSqliteCmd2.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#REQUESTEDDLL#'"
-                            If IsNothing(TmpSqliteCmd2.ExecuteScalar) Then
-                                TmpSqliteCmd2.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#REQUESTEDDLL#', 'EidClass.dll')"
-                                TmpSqliteCmd2.ExecuteNonQuery()
+                            SettingsCmd.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#REQUESTEDDLL#'"
+                            If IsNothing(SettingsCmd.ExecuteScalar) Then
+                                SettingsCmd.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#REQUESTEDDLL#', 'EidClass.dll')"
+                                SettingsCmd.ExecuteNonQuery()
                             End If
-                            TmpSqliteCmd2.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#PROVIDER#'"
-                            If IsNothing(TmpSqliteCmd2.ExecuteScalar) Then
-                                TmpSqliteCmd2.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#PROVIDER#', 'GALTENEX')"
-                                TmpSqliteCmd2.ExecuteNonQuery()
+                            SettingsCmd.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#PROVIDER#'"
+                            If IsNothing(SettingsCmd.ExecuteScalar) Then
+                                SettingsCmd.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#PROVIDER#', 'GALTENEX')"
+                                SettingsCmd.ExecuteNonQuery()
                             End If
-                            TmpSqliteCmd2.CommandText = "SELECT VariableValue FROM SettingsTable WHERE VariableName='#PROTECTED#'"
-                            If IsNothing(TmpSqliteCmd2.ExecuteScalar) Then
-                                TmpSqliteCmd2.CommandText = "INSERT INTO SettingsTable (VariableName, VariableValue) VALUES ('#PROTECTED#', 0)"
-                                TmpSqliteCmd2.ExecuteNonQuery()
+                            SettingsCmd.CommandText = "SELECT VariableValue FROM SettingsTable WHERE VariableName='#PROTECTED#'"
+                            If IsNothing(SettingsCmd.ExecuteScalar) Then
+                                SettingsCmd.CommandText = "INSERT INTO SettingsTable (VariableName, VariableValue) VALUES ('#PROTECTED#', 0)"
+                                SettingsCmd.ExecuteNonQuery()
                             End If
-                            TmpSqliteCmd2.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#PRODUCTID#'"
-                            If IsNothing(TmpSqliteCmd2.ExecuteScalar) Then
-                                TmpSqliteCmd2.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#PRODUCTID#', 'TID')"
-                                TmpSqliteCmd2.ExecuteNonQuery()
+                            SettingsCmd.CommandText = "SELECT VariableText FROM SettingsTable WHERE VariableName='#PRODUCTID#'"
+                            If IsNothing(SettingsCmd.ExecuteScalar) Then
+                                SettingsCmd.CommandText = "INSERT INTO SettingsTable (VariableName, VariableText) VALUES ('#PRODUCTID#', 'TID')"
+                                SettingsCmd.ExecuteNonQuery()
                             End If
                         Catch ex As Exception
                             RadMessageBox.Show("Impossible de mettre à jour les informations de sécurité", "WIN ID", MessageBoxButtons.OK, RadMessageIcon.Error, ex.Message)
                         Finally
-                            TmpSqliteCmd2.Dispose()
+                            SettingsCmd.Dispose()
                             SqliteCnx.Close()
                         End Try
                     End If
                     'FIN MODIFICATION CONNEXION INTERNET GALTENEX V7 (02/02/2023)
 
                     If chkApplyMTCorrespondance.Checked = True Then
-                        Dim SqliteCmd11 As New SqliteCommand("", SqliteCnx)
-                        Dim SqliteReader11 As SqliteDataReader
+                        Dim FieldNamesCmd As New SQLiteCommand("", SqliteCnx)
+                        Dim FieldNamesReader As SQLiteDataReader
                         Dim queryList As New List(Of String)
                         Dim SuffixForFieldID As String
                         SqliteCnx.Open()
                         ' Quotes are doubled because the values are written straight into SQL
                         ' literals.
-                        SqliteCmd11.CommandText = "SELECT ColumnId, SetOfFields FROM FieldNames WHERE SetOFFields = '" & txtOriginalMTSetOfField.Text.Trim.Replace("'", "''") & "'"
-                        SqliteReader11 = SqliteCmd11.ExecuteReader
-                        Do While SqliteReader11.Read
-                            SuffixForFieldID = SqliteReader11.Item("ColumnID").ToString.Substring(SqliteReader11.Item("ColumnID").ToString.IndexOf("_"))
+                        FieldNamesCmd.CommandText = "SELECT ColumnId, SetOfFields FROM FieldNames WHERE SetOFFields = '" & txtOriginalMTSetOfField.Text.Trim.Replace("'", "''") & "'"
+                        FieldNamesReader = FieldNamesCmd.ExecuteReader
+                        Do While FieldNamesReader.Read
+                            SuffixForFieldID = FieldNamesReader.Item("ColumnID").ToString.Substring(FieldNamesReader.Item("ColumnID").ToString.IndexOf("_"))
                             queryList.Add("UPDATE FieldNames SET ColumnID = '" & (txtDestinationMTSetOfField.Text.Trim & SuffixForFieldID).Replace("'", "''") & "' WHERE ColumnID = '" & (txtOriginalMTSetOfField.Text.Trim & SuffixForFieldID).Replace("'", "''") & "'")
                         Loop
-                        SqliteReader11.Dispose()
-                        SqliteCmd11.Dispose()
-                        SqliteCmd11 = New SqliteCommand
+                        FieldNamesReader.Dispose()
+                        FieldNamesCmd.Dispose()
                         queryList.Add("UPDATE FieldNames SET SetOfFields = '" & txtDestinationMTSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalMTSetOfField.Text.Trim.Replace("'", "''") & "'")
-                        SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE FieldNames SET SetOfFieldName = '{FR}" & txtMTDestinationHeader.Text.Trim.Replace("'", "''") & "' WHERE SetOfFieldName = '{FR}" & txtMTOriginalHeader.Text.Trim.Replace("'", "''") & "'")
-                        SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE FieldNames SET ParentName = '{FR}" & txtMTDestinationHeader.Text.Trim.Replace("'", "''") & "' WHERE ParentName = '{FR}" & txtMTOriginalHeader.Text.Trim.Replace("'", "''") & "'")
-                        SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE ColumnsDataMT SET SetOfFields = '" & txtDestinationMTSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalMTSetOfField.Text.Trim.Replace("'", "''") & "'")
                         ' All updates are run by one SqliteTransac call. On failure, the download
                         ' stops through the end-of-download cleanup.
@@ -334,38 +330,34 @@ Partial Public Class FrmMain
                         If ResultFromFunction <> "OK" Then
                             MessageBox.Show("ERREUR DE TRANSACTION" & dblcrlf & ResultFromFunction, "ERREUR", MessageBoxButtons.OK, MessageBoxIcon.Error) : SqliteCnx.Close() : GoTo EndOfDownload
                         End If
-                        SqliteReader11.Close()
+                        FieldNamesReader.Close()
                         SqliteCnx.Close()
                     End If
 
                     'modif 20230702
                     If chkApplyWFCorrespondance.Checked Then
-                        Dim SqliteCmd11 As New SqliteCommand("", SqliteCnx)
-                        Dim SqliteReader11 As SqliteDataReader
+                        Dim FieldNamesCmd As New SQLiteCommand("", SqliteCnx)
+                        Dim FieldNamesReader As SQLiteDataReader
                         Dim queryList As New List(Of String)
                         Dim SuffixForFieldID As String
                         SqliteCnx.Open()
-                        SqliteCmd11.CommandText = "SELECT ColumnId, SetOfFields FROM FieldNames WHERE SetOFFields = '" & txtOriginalWFSetOfField.Text.Trim.Replace("'", "''") & "'"
-                        SqliteReader11 = SqliteCmd11.ExecuteReader
-                        Do While SqliteReader11.Read
-                            SuffixForFieldID = SqliteReader11.Item("ColumnID").ToString.Substring(SqliteReader11.Item("ColumnID").ToString.IndexOf("_"))
+                        FieldNamesCmd.CommandText = "SELECT ColumnId, SetOfFields FROM FieldNames WHERE SetOFFields = '" & txtOriginalWFSetOfField.Text.Trim.Replace("'", "''") & "'"
+                        FieldNamesReader = FieldNamesCmd.ExecuteReader
+                        Do While FieldNamesReader.Read
+                            SuffixForFieldID = FieldNamesReader.Item("ColumnID").ToString.Substring(FieldNamesReader.Item("ColumnID").ToString.IndexOf("_"))
                             queryList.Add("UPDATE FieldNames SET ColumnID = '" & (txtDestinationWFSetOfField.Text.Trim & SuffixForFieldID).Replace("'", "''") & "' WHERE ColumnID = '" & (txtOriginalWFSetOfField.Text.Trim & SuffixForFieldID).Replace("'", "''") & "'")
                         Loop
-                        SqliteReader11.Dispose()
-                        SqliteCmd11.Dispose()
-                        SqliteCmd11 = New SqliteCommand
+                        FieldNamesReader.Dispose()
+                        FieldNamesCmd.Dispose()
                         queryList.Add("UPDATE FieldNames SET SetOfFields = '" & txtDestinationWFSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalWFSetOfField.Text.Trim.Replace("'", "''") & "'")
-                        SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE FieldNames SET SetOfFieldName = '{FR}" & txtWFDestinationHeader.Text.Trim.Replace("'", "''") & "' WHERE SetOfFieldName = '{FR}" & txtWFOriginalHeader.Text.Trim.Replace("'", "''") & "'")
-                        SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE FieldNames SET ParentName = '{FR}" & txtWFDestinationHeader.Text.Trim.Replace("'", "''") & "' WHERE ParentName = '{FR}" & txtWFOriginalHeader.Text.Trim.Replace("'", "''") & "'")
-                        SqliteCmd11 = New SqliteCommand
                         queryList.Add("UPDATE ColumnsDataWF SET SetOfFields = '" & txtDestinationWFSetOfField.Text.Trim.Replace("'", "''") & "' WHERE SetOfFields = '" & txtOriginalWFSetOfField.Text.Trim.Replace("'", "''") & "'")
                         ResultFromFunction = Functions.SqliteTransac(queryList, SqliteCnx.ConnectionString)
                         If ResultFromFunction <> "OK" Then
                             MessageBox.Show("ERREUR DE TRANSACTION" & dblcrlf & ResultFromFunction, "ERREUR", MessageBoxButtons.OK, MessageBoxIcon.Error) : SqliteCnx.Close() : GoTo EndOfDownload
                         End If
-                        SqliteReader11.Close()
+                        FieldNamesReader.Close()
                         SqliteCnx.Dispose()
                         sqliteCmd.Dispose()
                     End If

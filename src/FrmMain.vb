@@ -44,7 +44,7 @@ Partial Public Class FrmMain
         behavior.RegisterBehavior(GetType(GridViewDataRowInfo), New CustomGridDataRowBehavior())
 
         Me.GridView.SelectionMode = GridViewSelectionMode.CellSelect
-        Me.GridView.BeginEditMode = RadGridViewBeginEditMode.BeginEditOnDoubleClick Or RadGridViewBeginEditMode.BeginEditOnDoubleClick
+        Me.GridView.BeginEditMode = RadGridViewBeginEditMode.BeginEditOnDoubleClick
 
     End Sub
 
