@@ -23,7 +23,6 @@ Friend Module DateTreatment
 		Dim vbA2 As Double
 		Dim vbA As Double
 		Dim vbB As Double
-		Dim vfJulianDayFromDateTime As Double
 		Dim Temp1 As Double
 
 		' Only whole hours are used. The date is moved to UT before the calculation.
@@ -66,9 +65,7 @@ Friend Module DateTreatment
 
 		' A Julian day starts at noon, hence the .5. For example, 1 Jan 2000 12:00 gives -13 +
 		' 730134 + 428 + 1720994.5 + 1.5 = 2451545.0.
-		vfJulianDayFromDateTime = vbF2 + vbA + vbB + 1720994.5 + Temp1
-
-		Return vfJulianDayFromDateTime
+		Return vbF2 + vbA + vbB + 1720994.5 + Temp1
 	End Function
 	Public Function DateTimeFromJulianDay(ByVal fJD As Double, Optional ByVal iZone As Integer = 0) As Date
 		Dim annee As Integer

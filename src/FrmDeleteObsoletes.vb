@@ -70,12 +70,11 @@ Public Class FrmDeleteObsoletes
         If e.ColumnIndex = 1 Then
             Dim CurrentCode As String = GridView.CurrentRow.Cells("Code").Value
             Dim index As Int16 = TodeleteCatalogList.FindIndex(Function(s) s.Code = CurrentCode)
-            Dim apc As New Description
-            apc = TodeleteCatalogList(index)
+            Dim Catalog As Description = TodeleteCatalogList(index)
             If CType(GridView.Rows(e.RowIndex).Cells("Checked").Value, Boolean) Then
-                apc.Tag = "NOTHING"
+                Catalog.Tag = "NOTHING"
             Else
-                apc.Tag = "DEL"
+                Catalog.Tag = "DEL"
             End If
             UpdateCounter()
         End If

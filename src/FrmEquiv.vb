@@ -14,7 +14,7 @@ Partial Public Class FrmEquiv
     ''' Only the timer is started here, so the download and merge run from the message loop once the
     ''' form has been shown.
     ''' </summary>
-    Private Sub FrmTryForEquiv_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FrmEquiv_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         TimerLoad.Enabled = True
     End Sub
 
@@ -128,7 +128,7 @@ Partial Public Class FrmEquiv
     End Sub
 
     Private Sub FrmEquiv_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        wbequiv.GetLock()
+        wbEquiv.GetLock()
         Try
             ' NeedToSave is set only by a finished cell edit. The save button saves without asking;
             ' any other close asks.
@@ -148,7 +148,7 @@ Partial Public Class FrmEquiv
                 WbWeb.Close()
             End If
         Finally
-            wbequiv.ReleaseLock()
+            wbEquiv.ReleaseLock()
         End Try
 
         ' The downloaded copy is removed on every close; only the local file is kept.

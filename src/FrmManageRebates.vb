@@ -4,12 +4,9 @@ Imports Telerik.WinControls
 
 Public Class FrmManageRebates
     Dim cnxRebatesForSqlite As New SQLiteConnection("Datasource= " & IniElements.TarifV7Folder & "Rebates.qdbr")
-    Dim CurrentManCode As String = Nothing
     Dim SqliteCmdForRebates As New SQLiteCommand("", cnxRebatesForSqlite)
-    Dim SqlServerCmdForRebates As New SqlCommand("", cnxTarifV7)
     Dim Wb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbook(IO.Path.Combine(AppFolder, "Rebates.xlsx"))
     Dim Ws As SpreadsheetGear.IWorksheet = Wb.Sheets(0)
-    Dim CurrentWbRow As Long = 0
     Dim ManCode As String = Nothing
     Dim flgSave As Boolean = False
 
@@ -376,15 +373,15 @@ Public Class FrmManageRebates
         Next
         ' Addresses inside this range are relative to it, so its columns A and B below are the
         ' sheet's AA and AB. Because the range starts at row 1, its row numbers match the sheet's.
-        Dim SortRange As SpreadsheetGear.IRange = Ws.Cells("$AA$1:$AB$" & Ws.UsedRange.RowCount)
+        Dim KeyRange As SpreadsheetGear.IRange = Ws.Cells("$AA$1:$AB$" & Ws.UsedRange.RowCount)
         LoopLevel = 0
         ProgressBar.Value1 = 0
         ProgressBar.Text = "COMPARAISON CLASSEUR EXCEL --> FICHIER REMISES"
         Application.DoEvents()
-        For CurrentRow As Integer = 4 To SortRange.RowCount
+        For CurrentRow As Integer = 4 To KeyRange.RowCount
             ' This pass fails when the current key sorts before the imported one. The next pass
             ' fails on the reverse, so together they reject any row whose two keys differ.
-            If SortRange.Cells("$A$" & CurrentRow).Value < SortRange.Cells("$B$" & CurrentRow).Value Then
+            If KeyRange.Cells("$A$" & CurrentRow).Value < KeyRange.Cells("$B$" & CurrentRow).Value Then
                 ProgressBar.Value1 = 0
                 ProgressBar.Text = "FIN DE TRAITEMENT"
                 Application.DoEvents()
@@ -401,8 +398,8 @@ Public Class FrmManageRebates
         ProgressBar.Value1 = 0
         ProgressBar.Text = "COMPARAISON FICHIER REMISES --> CLASSEUR EXCEL "
         Application.DoEvents()
-        For CurrentRow As Integer = 4 To SortRange.RowCount
-            If SortRange.Cells("$B$" & CurrentRow).Value < SortRange.Cells("$A$" & CurrentRow).Value Then
+        For CurrentRow As Integer = 4 To KeyRange.RowCount
+            If KeyRange.Cells("$B$" & CurrentRow).Value < KeyRange.Cells("$A$" & CurrentRow).Value Then
                 ProgressBar.Value1 = 0
                 ProgressBar.Text = "FIN DE TRAITEMENT"
                 Application.DoEvents()

@@ -355,13 +355,13 @@ Module Mixing
             ' On regarde si la version du fichier de destination est la meme que la source
             '--------------------------------------
             SqlcmdForTarifV7.CommandText = "SELECT VariableValue FROM SettingsTable WHERE UPPER(VariableName) = '#FILEVERSION#'"
-            Dim vervf As Object = SqlcmdForTarifV7.ExecuteScalar
+            Dim DestinationFileVersion As Object = SqlcmdForTarifV7.ExecuteScalar
             SqlcmdForTarifV7.CommandText = "SELECT VariableValue FROM [SOURCE_TARIF].[TARIFID_SOURCE].[dbo].[SettingsTable] WHERE UPPER(VariableName) = '#FILEVERSION#'"
-            Dim versrc As Object = SqlcmdForTarifV7.ExecuteScalar
-            If versrc <> vervf Then
+            Dim SourceFileVersion As Object = SqlcmdForTarifV7.ExecuteScalar
+            If SourceFileVersion <> DestinationFileVersion Then
                 ' A Return inside the Try skips Commit. Close in the Finally then rolls back the
                 ' pending transaction, so nothing is written.
-                Return "La version du fichier d'origine (" & versrc & ") n'est pas la même que le fichier de destination (" & vervf & ")" & dblcrlf & "Veuillez mettre votre logiciel Win ID à jour"
+                Return "La version du fichier d'origine (" & SourceFileVersion & ") n'est pas la même que le fichier de destination (" & DestinationFileVersion & ")" & dblcrlf & "Veuillez mettre votre logiciel Win ID à jour"
             End If
 
             '-------------------------------------
