@@ -133,6 +133,9 @@ Public Class SqlServerJobs
         Dim f = OpenMain()
         Using d As New Dialogs("Oui")
             ChooseProduct(f, 2)
+            ' The obsolete row is the current row: the shorter list bound again after the dialog must not end the program.
+            Dim inner = CType(Grid(f).Controls(0), DataGridView)
+            inner.CurrentCell = inner.Rows(ResList().FindIndex(Function(c) c.Code = "OLDM")).Cells(1)
             InDialog(d, f, "btnObsolete", Sub(dlg) Click(dlg, "btnDelete"))
             Assert.That(d.Seen.Single(), [Does].StartWith("Etes vous sur de vouloir supprimer"))
         End Using

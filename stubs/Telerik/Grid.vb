@@ -330,6 +330,8 @@ Namespace Telerik.WinControls.UI
             End Get
             Set(value As Object)
                 Grid.DataSource = Nothing
+                ' The form keeps the list's currency manager: its position is brought within a list that became shorter.
+                If value IsNot Nothing Then CType(Grid.BindingContext(value), CurrencyManager).Refresh()
                 Grid.DataSource = value
             End Set
         End Property
